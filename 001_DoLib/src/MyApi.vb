@@ -1,0 +1,45 @@
+Public Class MyApi
+    Dim ApiUrl As String = "http://registrar.example/api/"
+    Dim NowDo As String = ""
+    Dim Action As String = ""
+    Dim Userid As String = ""
+    Dim PassWord As String = ""
+    Dim Dpass
+    Public Event MyReturn(ByVal re As String)
+
+    Public Sub New(ByVal D As String, ByVal U As String, ByVal P As String, ByVal Dp As String)
+        NowDo = D
+        Userid = U
+        PassWord = P
+        Dpass = Dp
+    End Sub
+
+    '域名是否注册
+    Public Sub DoisReg()
+        ApiUrl = ApiUrl & "DomainIsreg.asp?Dname=" & NowDo
+        GetStage()
+    End Sub
+
+    '域名注册
+    Public Sub DoToReg()
+        ApiUrl = ApiUrl & "domain_reg.asp?action=softdoreg&domain=" & NowDo & "&userid=" & Userid & "&password=" & PassWord & "&years=1&dopwd=" & Dpass
+        GetStage()
+    End Sub
+
+    Private Sub GetStage()
+        Try
+            Dim source As New GetSource(ApiUrl)
+            AddHandler source.MyEvents, AddressOf GetZgsj_MyEvents
+            Dim gets As New Threading.Thread(AddressOf source.GetAll)
+            gets.Start()
+        Catch ex As Exception
+            RaiseEvent MyReturn("SerV_Err")
+        End Try
+    End Sub
+
+    Private Sub GetZgsj_MyEvents(ByVal re As String)
+        RaiseEvent MyReturn(re)
+    End Sub
+
+
+End Class
