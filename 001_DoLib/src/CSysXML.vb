@@ -19,7 +19,7 @@ Public Class CSysXML
             Return True
         Catch ex As Exception
             '建立xml文档头，如<?xml version="1.0" encoding="utf-8" ?> 
-            Dim sWriter As New XmlTextWriter(XmlFile, Text.Encoding.UTF8)
+            Dim sWriter As New XmlTextWriter(XmlFile, System.Text.Encoding.UTF8)
             sWriter.WriteStartDocument()
 
             '建立根结点，<Root>
@@ -70,7 +70,7 @@ Public Class CSysXML
             ' reloaded.
             Dim xml As XmlDocument = New XmlDocument
             xml.Load(Me.XmlFile)
-            Dim branchNodes As XmlNodeList = xml.SelectSingleNode("root").ChildNodes
+            Dim branchNodes As XmlNodeList = xml.SelectSingleNode("Root").ChildNodes
             For Each eachNode As XmlNode In branchNodes
                 ' A non-element child under the root, such as a comment, makes this cast throw and
                 ' nothing is saved.
@@ -94,7 +94,7 @@ Public Class CSysXML
             End If
             Dim xml As XmlDocument = New XmlDocument
             xml.Load(Me.XmlFile)
-            Dim branchNodes As XmlNodeList = xml.SelectSingleNode("root").ChildNodes
+            Dim branchNodes As XmlNodeList = xml.SelectSingleNode("Root").ChildNodes
             For Each eachNode As XmlNode In branchNodes
                 Dim element As XmlElement = CType(eachNode, XmlElement)
                 If element.GetAttribute("id") = ID Then
@@ -118,7 +118,7 @@ Public Class CSysXML
             Dim tem As String = ""
 
             Dim R As New System.Text.RegularExpressions.Regex(LCase(app))
-            Dim Rec As System.Text.RegularExpressions.MatchCollection = R.Matches(XmlFile)
+            Dim Rec As System.Text.RegularExpressions.MatchCollection = R.Matches(IO.File.ReadAllText(XmlFile))
             ' Only the last match is used; with no match, Item(-1) throws and no event is raised.
             Dim i As Integer = Rec.Count - 1
             tem = Rec.Item(i).Value

@@ -17,6 +17,21 @@ Public Class MainForm
     Public Sub New()
         InitializeComponent()
         AddHandler NewBtn1.Click, AddressOf Button1_Click
+        AddHandler NewListView2.ItemSelect, AddressOf ListViewNF2_ItemSelect
+    End Sub
+
+    ''' <summary>
+    ''' 开始 and 继续: the words of the text with the chosen suffixes are queried on MyThread, and
+    ''' each result comes back through MyInput_Settle.
+    ''' </summary>
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        MyInput = New DoLib.Latina(MytextBox1._text, MyComo1._selDo)
+        AddHandler MyInput.Settle, AddressOf MyInput_Settle
+        MyInput._AppIsRun = True
+        MyInput._RulePause = False
+        MyDelegate = AddressOf MyInput.Getlist
+        MyThread = New Threading.Thread(MyDelegate)
+        MyThread.Start()
     End Sub
 
     ''' <summary>

@@ -199,7 +199,7 @@ Module PublicFn
         Dim nStr As String = ""
         Try
             Dim pattern As String = "[^a-z0-9\-]"
-            Dim r As New Text.RegularExpressions.Regex(LCase(pattern))
+            Dim r As New System.Text.RegularExpressions.Regex(LCase(pattern))
             str = r.Replace(str, "|")
             Dim sList As Array = Split(str, "|", , CompareMethod.Binary)
             Dim aList As New List(Of String)
@@ -264,6 +264,7 @@ Module PublicFn
             p.FileName = tit & "_" & checkTime()
             If p.ShowDialog() = DialogResult.OK Then
                 Dim s As Stream = p.OpenFile()
+                s.Close()
                 Dim file As String = p.FileName.ToString()
                 Return file
             Else
@@ -356,7 +357,7 @@ Module PublicFn
     Public Function checkTime()
 
         Return Year(Now) & Right("00" & Month(Now), 2) &
-                    Right("00" & Day(Now), 2) &
+                    Right("00" & DateAndTime.Day(Now), 2) &
                     Right("00" & Hour(Now), 2) &
                     Right("00" & Minute(Now), 2) &
                     Right("00" & Second(Now), 2)

@@ -1,0 +1,103 @@
+Imports InputDoCom
+
+''' <summary>
+''' The program's jobs, through MainForm as the program makes and joins it.
+''' </summary>
+Public Class ProgramTests
+    Implements IDisposable
+    Private Form As MainForm
+
+    Public Sub New()
+        StartServer()
+        Form = New MainForm()
+        Form.Show()
+        Application.DoEvents()
+    End Sub
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.Close()
+    End Sub
+
+    Private Function Rows(ByVal list As Ctrls.NewListView) As List(Of String)
+        Return (From r As ListViewItem In CType(list.Controls(0), ListView).Items Select String.Join("|", From s As ListViewItem.ListViewSubItem In r.SubItems Select s.Text)).ToList()
+    End Function
+    Private Function Count() As Integer
+        Return Rows(Form.NewListView1).Count + Rows(Form.NewListView2).Count
+    End Function
+
+    <Fact>
+    Public Sub MainFormShowsListsSuffixesAndText()
+        Dim heads = From c As ColumnHeader In CType(Form.NewListView1.Controls(0), ListView).Columns Select c.Text
+        Assert.Equal("序号|域名|查询结果|注册时间|更新时间|到期时间|数据源", String.Join("|", heads))
+        Assert.Equal(5, CType(Form.NewListView2.Controls(0), ListView).Columns.Count)
+        Assert.Equal("COM,NET,INFO,ORG", Form.MyComo1._CmList)
+        Assert.Equal(".COM", Form.MyComo1._selDo)
+        Assert.StartsWith("The Australian contribution", Form.MytextBox1._text)
+    End Sub
+
+    <Fact>
+    Public Sub StartSortsNamesIntoRegisteredAndFree()
+        Form.MytextBox1._text = "Normandy, hello! freeword"
+        Form.MyComo1._selDo = ".COM,.INFO"
+        Press(Form.NewBtn1)
+        Assert.True(WaitFor(Function() Count() = 6))
+        Assert.Contains("已被注册|1998-04-14|2024-03-15|2029-04-13|normandy", Rows(Form.NewListView1).Select(Function(r) Mid(r, InStr(r, "|") + 14)))
+        Assert.Equal(2, Rows(Form.NewListView1).Count)
+        Assert.Contains("freeword.info|未被注册|freeword|点击注册", Rows(Form.NewListView2).Select(Function(r) Mid(r, InStr(r, "|") + 1)))
+        Assert.Equal("进度：已查询6条，已注册2个，未注册4个", Form.Label1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub StopHaltsTheQueryAndContinueRunsItAgain()
+        Press(Form.NewBtn1)
+        WaitFor(Function() Count() >= 3)
+        Press(Form.NewBtn3)
+        Assert.Equal("继续", Form.NewBtn1._MyLabelT)
+        WaitFor(Function() False, 2)
+        Dim n As Integer = Count()
+        WaitFor(Function() False, 2)
+        Assert.Equal(n, Count())
+        Assert.True(n < 20)
+        Press(Form.NewBtn1)
+        Assert.True(WaitFor(Function() Count() > n + 2))
+        Press(Form.NewBtn3)
+    End Sub
+
+    ''' <summary>
+    ''' Answers the next file dialog with the file name given.
+    ''' </summary>
+    Private Sub Answer(ByVal file As String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim d As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.AcceptButton IsNot Nothing)
+                               If d Is Nothing Then Exit Sub
+                               t.Stop()
+                               d.Controls.Cast(Of Control).Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = file
+                               CType(d.AcceptButton, Button).PerformClick()
+                           End Sub
+        t.Start()
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheRowsAsCsv()
+        Form.NewListView2._WiList = New String() {"1", "a.com", "未被注册", "a,b", "点击注册"}
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "free" & Now.Ticks & ".csv")
+        Answer(file)
+        Press(Form.NewBtn5)
+        Assert.Equal(New String() {"序号,域名,查询结果,数据源,立即注册", "1,a.com,未被注册,""a,b"",点击注册"}, IO.File.ReadAllLines(file))
+    End Sub
+
+    <Fact>
+    Public Sub ImportLoadsAFileClearEmptiesAndTheBoxGrowsWhileFocused()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "words" & Now.Ticks & ".txt")
+        IO.File.WriteAllText(file, " abc def" & vbCrLf & "ghi ")
+        Answer(file)
+        Press(Form.NewBtn2)
+        Assert.True(WaitFor(Function() Form.MytextBox1._text = "abc def" & vbLf & "ghi"))
+        Press(Form.NewBtn6)
+        Assert.Equal("", Form.MytextBox1._text)
+        Press(Form.MytextBox1.Controls(0), "OnEnter")
+        Assert.Equal(120, Form.MytextBox1.Height)
+        Press(Form.MytextBox1.Controls(0), "OnLeave")
+        Assert.Equal(31, Form.MytextBox1.Height)
+    End Sub
+End Class
