@@ -36,13 +36,13 @@ Public Class ProgramTests
 
     <Fact>
     Public Sub StartSortsNamesIntoRegisteredAndFree()
-        Form.MytextBox1._text = "Normandy, hello! freeword"
+        Form.MytextBox1._text = "Normandy, hello! Москва"
         Form.MyComo1._selDo = ".COM,.INFO"
         Press(Form.NewBtn1)
         Assert.True(WaitFor(Function() Count() = 6))
         Assert.Contains("已被注册|1998-04-14|2024-03-15|2029-04-13|normandy", Rows(Form.NewListView1).Select(Function(r) Mid(r, InStr(r, "|") + 14)))
         Assert.Equal(2, Rows(Form.NewListView1).Count)
-        Assert.Contains("freeword.info|未被注册|freeword|点击注册", Rows(Form.NewListView2).Select(Function(r) Mid(r, InStr(r, "|") + 1)))
+        Assert.Contains("moskva.info|未被注册|москва|点击注册", Rows(Form.NewListView2).Select(Function(r) Mid(r, InStr(r, "|") + 1)))
         Assert.Equal("进度：已查询6条，已注册2个，未注册4个", Form.Label1.Text)
     End Sub
 
@@ -60,6 +60,32 @@ Public Class ProgramTests
         Press(Form.NewBtn1)
         Assert.True(WaitFor(Function() Count() > n + 2))
         Press(Form.NewBtn3)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsFromAgeDllAndTheRegisterLink()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "reg" & Now.Ticks)
+        IO.Directory.CreateDirectory(dir)
+        IO.File.WriteAllText(dir & "/page-free.com", "#!/bin/sh" & vbLf & "touch " & dir & "/opened" & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & dir & "/page-free.com").WaitForExit()
+        Dim age As String = IO.Path.Combine(Application.StartupPath, "Age.dll")
+        Dim des As New DoLib.MyDes("FreeInput_name≡域名查询" & vbCrLf & "FreeInput_ad≡http://ad.example/" & vbCrLf & "DoReg_Page≡" & dir & "/page-", age)
+        des.WriteStr()
+        Try
+            Dim f As New MainForm()
+            f.Show()
+            Assert.True(WaitFor(Function() PublicFn.DoReg_Page = dir & "/page-"))
+            Assert.Equal("域名查询", f.Text)
+            Assert.Equal("http://ad.example/", f.WebBox1._Url)
+            f.NewListView2._WiList = New String() {"1", "free.com", "未被注册", "free", "点击注册"}
+            Dim list As ListView = CType(f.NewListView2.Controls(0), ListView)
+            Dim cell As Rectangle = list.Items(0).SubItems(4).Bounds
+            Press(list, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 5, cell.Y + 5, 0))
+            Assert.True(WaitFor(Function() IO.File.Exists(dir & "/opened"), 5))
+            f.Close()
+        Finally
+            IO.File.Delete(age)
+        End Try
     End Sub
 
     ''' <summary>
