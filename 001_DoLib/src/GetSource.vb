@@ -42,6 +42,7 @@ Public Class GetSource
             Dim sr As StreamReader = New _
             System.IO.StreamReader(httpResp.GetResponseStream())
             strResult = sr.ReadToEnd()
+            sr.Close()
             Return strResult
         Catch ex As Exception
             strResult = "ERROR! " + ex.Message.ToString()
