@@ -97,6 +97,8 @@ Public Class LibraryTests
         p.PostHttp()
         p.NewPostHttp()
         Assert.Equal(New String() {"reg:<returninfo>yes</returninfo>", "vip:NO", "vip:NO"}, got)
+        Dim v As New GetSource("http://vip.registrar.example/login.asp", "userid=u&password=p")
+        Assert.Equal(New String() {"NO", "NO", "NO"}, New String() {v.postData(), v.postData(), v.postData()})
         Dim s As New GetSource(zgsj & "?d_name=free.com")
         Assert.Equal("<returninfo>no</returninfo>", s.GetHTML())
         Assert.Equal(",no", s.GetLabel(s.GetHTML(), "<returninfo>", "</returninfo>"))

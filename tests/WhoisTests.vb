@@ -38,6 +38,8 @@ Public Class WhoisTests
     Public Sub ASuffixWithoutServerIsNotReportedFree()
         Dim d As DoInfo = Query("abc.zz")
         Assert.Equal("已被注册|-", d.IsReg & "|" & d.RegTime)
+        d = Query("tbilisi.ge")
+        Assert.Equal("已被注册|-", d.IsReg & "|" & d.RegTime)
         Assert.Equal("SuffErr", Cmd.DoMainInfo("abc.zz"))
         Assert.Equal("SuffNull", Cmd.DoMainInfo("abc."))
     End Sub
@@ -108,7 +110,7 @@ Public Class WhoisTests
     <Fact>
     Public Sub RushCheckDropsNamesThatCannotBeBackordered()
         Dim got As New List(Of String)
-        Dim r As New RushCheck(New Collections.ArrayList From {"normandy.com", "london.info"})
+        Dim r As New RushCheck(New Collections.ArrayList From {"normandy.com", "london.info", "zzfree.com"})
         AddHandler r.MyReturn, Sub(s)
                                    SyncLock got
                                        got.Add(s)
@@ -117,7 +119,7 @@ Public Class WhoisTests
         Dim t As New Threading.Thread(AddressOf r.Run)
         t.Start()
         Try
-            Assert.True(WaitFor(Function() got.Contains("normandy.com 无法抢注，已退出查询列表") And got.Contains("london.info 正在进行域名抢注排队。")))
+            Assert.True(WaitFor(Function() got.Contains("normandy.com 无法抢注，已退出查询列表") And got.Contains("london.info 正在进行域名抢注排队。") And got.Contains("zzfree.com 正在发送抢注请求。")))
         Finally
             r._IsRun = False
         End Try

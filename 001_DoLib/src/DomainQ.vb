@@ -88,7 +88,7 @@ Public Class DomainQ
             '不存在 返回
             Return "WhoisErr"
         End If
-        Dim leng As Integer = InStr((insf + Len(DoName.Suffix)), WhoisTable, "|") - insf
+        Dim leng As Integer = InStr((insf + Len(DoName.Suffix)), WhoisTable & "|", "|") - insf
         Dim Whserver As String = Mid(WhoisTable, insf + 2 + Len(DoName.Suffix), leng - 2 - Len(DoName.Suffix))
         Return Whserver
     End Function
@@ -109,6 +109,8 @@ Public Class DomainQ
             Rea = reg.IsMatch(Dinfo)
             If Rea = True Then
                 DoName.IsReg = "未被注册"
+                DoName.Status = "no"
+                DoName.DoStaStr = "可以抢注"
             Else
                 Dim getdo As GetSource
                 Dim bt As Thread

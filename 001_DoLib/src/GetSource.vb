@@ -70,6 +70,7 @@ Public Class GetSource
         Dim sr As StreamReader = New _
             System.IO.StreamReader(respone.GetResponseStream(), System.Text.Encoding.GetEncoding("GB2312"))
         Dim re As String = sr.ReadToEnd()
+        sr.Close()
         Return re
     End Function
 
