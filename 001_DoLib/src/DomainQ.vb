@@ -110,7 +110,7 @@ Public Class DomainQ
             If Rea = True Then
                 DoName.IsReg = "未被注册"
                 DoName.Status = "no"
-                DoName.DoStaStr = "可以抢注"
+                Dostr()
             Else
                 Dim getdo As GetSource
                 Dim bt As Thread
