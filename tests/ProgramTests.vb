@@ -88,6 +88,22 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PublicFnMakesFoldersWritesReadsAndDecodes()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "fn" & Now.Ticks)
+        PublicFn.BulidFord(dir & "/a/b")
+        Assert.True(IO.Directory.Exists(dir & "/a/b"))
+        Assert.Equal("OK", PublicFn.writetext(dir & "/a/b/x.txt", 2, "x"))
+        Dim lines As New List(Of String)
+        Dim t As New InputDoCom.Text(dir & "/a/b/x.txt")
+        AddHandler t.MyEvent, Sub(k, v) lines.Add(k & ":" & v)
+        t.GetStrL()
+        Assert.Equal(New String() {"GetStr:x", "RunOver:"}, lines)
+        Assert.Equal("OK", PublicFn.writetext(dir & "/a/b/x.txt", 1, "y"))
+        Assert.Equal("100% a b", PublicFn.URLDecode("100%+a+%62"))
+        Assert.Equal(3, PublicVal.MinLen)
+    End Sub
+
     ''' <summary>
     ''' Answers the next file dialog with the file name given.
     ''' </summary>

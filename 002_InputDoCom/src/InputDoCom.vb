@@ -38,6 +38,7 @@ Public Class Text
         Try
             Dim sr As StreamReader
             sr = New StreamReader(Me.FileName)
+            Using sr
             Dim line As String
             line = ""
             Do
@@ -48,6 +49,7 @@ Public Class Text
                     RaiseEvent MyEvent("GetStr", line)
                 End If
             Loop Until line Is Nothing
+            End Using
             RaiseEvent MyEvent("RunOver", "")
         Catch ex As Exception
             ' A failure is marked by nReturn being "RunOver", while normal completion sends "".

@@ -51,7 +51,7 @@ Module PublicFn
         Dim c As Object, i As Object, ss As Object
         For i = 1 To Len(enStr)
             c = Mid(enStr, CInt(i), 1)
-            If c = "%" Then
+            If c = "%" And isvalidhex(Mid(enStr, CInt(i), 3)) Then
                 ss = HexValue(Mid(enStr, i + 1, 2))
                 If ss < 128 Then
                     deStr = deStr & Chr(CInt(ss))
@@ -96,11 +96,11 @@ Module PublicFn
             ncheck = False
         Else
             c = Mid(str, 2, 1)
-            If Not ((c >= "0" And c <= "9") Or (c >= "A" And c <= "Z")) Then
+            If Not ((c >= "0" And c <= "9") Or (c >= "A" And c <= "F")) Then
                 ncheck = False
             Else
                 c = Mid(str, 3, 1)
-                If Not ((c >= "0" And c <= "9") Or (c >= "A" And c <= "Z")) Then ncheck = False
+                If Not ((c >= "0" And c <= "9") Or (c >= "A" And c <= "F")) Then ncheck = False
             End If
         End If
         Return ncheck
@@ -139,7 +139,7 @@ Module PublicFn
     End Function
     '建立目录。如果目录已存在，则不建立。
     Public Sub BulidFord(ByVal strPath As String)
-        If blnDirExist(strPath) = True Then
+        If Not IO.Directory.Exists(strPath) Then
             IO.Directory.CreateDirectory(strPath)
         End If
     End Sub
@@ -186,7 +186,7 @@ Module PublicFn
             objstreamwriter = Nothing
             fs.Close()
             fs = Nothing
-            writetext = "Fail"
+            writetext = "OK"
         Catch ex As Exception
             writetext = "Fail"
             ex = Nothing
@@ -241,6 +241,7 @@ Module PublicFn
                     rValue &= "Reply timed out" + vbNewLine
                 End If
             Next
+            pinger.Dispose()
         Catch ex As Exception
             Return "Ping error"
         End Try
@@ -356,11 +357,12 @@ Module PublicFn
 
     Public Function checkTime()
 
-        Return Year(Now) & Right("00" & Month(Now), 2) &
-                    Right("00" & DateAndTime.Day(Now), 2) &
-                    Right("00" & Hour(Now), 2) &
-                    Right("00" & Minute(Now), 2) &
-                    Right("00" & Second(Now), 2)
+        Dim t As Date = Now
+        Return Year(t) & Right("00" & Month(t), 2) &
+                    Right("00" & DateAndTime.Day(t), 2) &
+                    Right("00" & Hour(t), 2) &
+                    Right("00" & Minute(t), 2) &
+                    Right("00" & Second(t), 2)
 
     End Function
 
@@ -390,13 +392,16 @@ Module PublicFn
 
     Public Function StrWidth(ByVal str As String) As Integer
         Try
-            Dim Graphic As Graphics = Graphics.FromImage(New Bitmap(200, 20))
+            Dim Bmp As New Bitmap(200, 20)
+            Dim Graphic As Graphics = Graphics.FromImage(Bmp)
             Dim SiZe As SizeF
             Dim wiild As Integer
             Dim Font As New Font("", 9)
             SiZe = Graphic.MeasureString(str, Font)
             wiild = CInt(SiZe.Width)
             Graphic.Dispose()
+            Font.Dispose()
+            Bmp.Dispose()
             Return wiild
         Catch oex As Exception
             Return 0

@@ -19,7 +19,7 @@ Module PublicVal
     Public MinLen As Integer = 3
     Public MaxLen As Integer = 10
     Public FormOpa As Double = 0.95
-    Private MyFont As New Font("", "")
+    Private MyFont As New Font("", 9)
     Public OnlyShow As Boolean = False
     Public DoReList As New ArrayList
     Public UnReList As New ArrayList
