@@ -31,6 +31,9 @@ Public Class LibraryTests
         Assert.Equal("RunOver", over)
         Assert.True(WaitFor(Function() got.Count = 2))
         Assert.Equal(New String() {"hello.com|已被注册", "qwert.com|未被注册"}, got.OrderBy(Function(s) s))
+        IO.File.AppendAllText(file, "")
+        t.GetByL()
+        IO.File.AppendAllText(file, "")
     End Sub
 
     <Fact>
@@ -39,6 +42,7 @@ Public Class LibraryTests
         Dim w As New Text(file, "one")
         w.WriteFile()
         Dim a As New Text(file, "two")
+        Assert.Equal("two", a._FileValue)
         a.WriteFile()
         Dim got As String = ""
         Dim r As New Text(file)
@@ -49,6 +53,18 @@ Public Class LibraryTests
         AddHandler folder.MyEvent, Sub(k, v) got = v
         folder.GetFiles()
         Assert.StartsWith("|out,", got)
+        Dim c As New Text(Dir & "/none/new.txt", "x")
+        AddHandler c.MyEvent, Sub(k, v) got = k & ":" & v
+        c.CreatFile()
+        Assert.Equal("CreatFile:Err", got)
+        Dim cwd As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Dir
+        Try
+            Call New Text("rel\x.txt", "r").WriteFile()
+        Finally
+            Environment.CurrentDirectory = cwd
+        End Try
+        Assert.True(IO.File.Exists(Dir & "/rel/x.txt"))
     End Sub
 
     <Fact>
@@ -67,6 +83,10 @@ Public Class LibraryTests
         AddHandler one.MyReturn, Sub(k, v) got.Add(k & ":" & v)
         one.GetLab()
         Assert.Equal("DoReg_Page:http://reg.example/?d=", got.Last())
+        Dim bad As New MyDes("x", Dir & "/none/Age.dll")
+        AddHandler bad.ReturnStr, Sub(re) got.Add(re)
+        bad.WriteStr()
+        Assert.Equal("SaveErr", got.Last())
     End Sub
 
     <Fact>
@@ -83,6 +103,15 @@ Public Class LibraryTests
         x.GetXmlByLine()
         Assert.Equal("CBA", got)
         Assert.DoesNotContain("id=""1""", IO.File.ReadAllText(Dir & "/set.xml"))
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).ToList().ForEach(Sub(f) f.Close())
+        t.Start()
+        Try
+            Assert.Equal("$", x.GetElement("item", "note"))
+            Assert.Equal("", x.GetElement("item", "note"))
+        Finally
+            t.Stop()
+        End Try
     End Sub
 
     <Fact>

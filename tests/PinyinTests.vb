@@ -29,6 +29,14 @@ Public Class PinyinTests
         AddHandler l.Settle, Sub(s, d) got.Add(s & ">" & d)
         l.Getlist()
         Assert.Equal(New String() {"北京>beijing.com", "北京>beijing.cn", "亍安>亍an.com", "亍安>亍an.cn", "ab>ab.com", "ab>ab.cn", "#RunOver#>#RunOver#"}, got)
+        got.Clear()
+        Dim f As New DoLib.LaDing("ab", "com")
+        AddHandler f.Settle, Sub(s, d)
+                                 got.Add(s & ">" & d)
+                                 If s <> "#RunOver#" Then Throw New InvalidOperationException("full")
+                             End Sub
+        f.Getlist()
+        Assert.Equal(New String() {"ab>ab.com", "#RunOver#>full"}, got)
     End Sub
 
     <Fact>

@@ -35,11 +35,9 @@ Public Class WhoisTests
     End Sub
 
     <Fact>
-    Public Sub ASuffixWithoutServerIsNotReportedFree()
-        Dim d As DoInfo = Query("abc.zz")
-        Assert.Equal("已被注册|-", d.IsReg & "|" & d.RegTime)
-        d = Query("tbilisi.ge")
-        Assert.Equal("已被注册|-", d.IsReg & "|" & d.RegTime)
+    Public Sub ALookupWithoutAnAnswerIsReportedAsSuch()
+        Assert.Equal("获取超时", Query("abc.zz").IsReg)
+        Assert.Equal("获取超时", Query("tbilisi.ge").IsReg)
         Assert.Equal("SuffErr", Cmd.DoMainInfo("abc.zz"))
         Assert.Equal("SuffNull", Cmd.DoMainInfo("abc."))
     End Sub
@@ -52,6 +50,17 @@ Public Class WhoisTests
         Assert.Equal("clientupdateprohibited", Cmd.GetStatus("battle.net"))
         Assert.Equal("abuse@registrar.example", Cmd.GetWhoisServer2("normandy.com"))
         Assert.Equal("dnsadmin@baidu.example", Cmd.GetWhoisServer2("baidu.cn"))
+        Assert.Contains("No match for ""WWW.NORMANDY.COM""", Cmd.DoMainInfo("www.normandy.com"))
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Parse("127.0.0.2"), 43)
+        l.Start()
+        l.BeginAcceptTcpClient(Sub(ar)
+                                   Dim c As Net.Sockets.TcpClient = l.EndAcceptTcpClient(ar)
+                                   c.GetStream().Read(New Byte(99) {}, 0, 100)
+                                   c.GetStream().Write(System.Text.Encoding.UTF8.GetBytes("Status: ok" & vbCrLf), 0, 12)
+                                   c.Close()
+                               End Sub, Nothing)
+        Assert.Equal("Status: ok" & vbCrLf, Cmd.doWhoisQuery("short.com", "127.0.0.2"))
+        l.Stop()
     End Sub
 
     <Fact>
@@ -104,7 +113,7 @@ Public Class WhoisTests
         Dim f As New SingleDomain("battle.net")
         run(f, AddressOf f.GetStatus)
         Assert.Equal(New String() {"normandy.com|已被注册|x", "normandy.com|已被注册|1998年04月14日|2024年03月15日|2029年04月13日",
-                     "london.info|2025年08月01日|2025年08月01日|2024年07月09日 凌晨：02:00:00|pendingdelete|立即执行", "battle.net|clientupdateprohibited"}, got)
+                     "london.info|2001年08月01日|2025年08月01日|2024年07月09日 凌晨：02:00:00|pendingdelete|立即执行", "battle.net|clientupdateprohibited"}, got)
     End Sub
 
     <Fact>

@@ -142,7 +142,7 @@ Public Class CSysXML
         Catch ex As Exception
             MsgBox(ex.Message.ToString)
             ' XML_Insert reloads XmlDoc from the file, so a later call sees the new element.
-            XML_Insert(node, element, "", "", "")
+            XML_Insert("//" & node, element, "", "", "")
             Return "$"
         End Try
     End Function

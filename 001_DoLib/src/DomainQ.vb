@@ -31,7 +31,7 @@ Public Class DomainQ
 
     ''' <summary>
     ''' Sends the domain plus CRLF to port 43 and collects the reply as UTF-8 text. It returns
-    ''' "ServerErr" when no server is known or the exchange throws.
+    ''' "ServerErr" when no server is known or the exchange throws; a read waits 10 seconds at most.
     ''' </summary>
     Private Function doWhoisQuery() As String
         '查询服务商
@@ -40,8 +40,10 @@ Public Class DomainQ
         Dim tcpClient As New TcpClient()
         ' SendTimeout is in milliseconds.
         tcpClient.SendTimeout = 10
+        tcpClient.ReceiveTimeout = 10000
         Whserver = GetServer()
         If Whserver = "WhoisErr" Then
+            tcpClient.Close()
             Return "ServerErr"
         End If
         Try
@@ -56,9 +58,8 @@ Public Class DomainQ
                 Dim bytes As [Byte]() = New [Byte](tcpClient.ReceiveBufferSize) {}
                 Dim numberOfBytesRead As Integer = 0
                 numberOfBytesRead = networkStream.Read(bytes, 0, CInt(tcpClient.ReceiveBufferSize))
-                ' Reading stops at the first read of fewer than 64 bytes. That read's bytes are
-                ' not appended, so a first read under 64 bytes leaves the result empty.
-                Do While (numberOfBytesRead >= 64)
+                ' Reading goes on until the server closes the connection and Read returns 0.
+                Do While (numberOfBytesRead > 0)
                     result = result + Encoding.UTF8.GetString(bytes, 0, numberOfBytesRead)
                     numberOfBytesRead = networkStream.Read(bytes, 0, CInt(tcpClient.ReceiveBufferSize))
                 Loop
@@ -96,8 +97,8 @@ Public Class DomainQ
     Public Sub DoMainIsReg()
         '调用查询
         Dinfo = LCase(doWhoisQuery())
-        ' An empty reply from doWhoisQuery is reported as a timeout.
-        If Dinfo = "" Then
+        ' An empty reply, or no server or answer (ServerErr), is reported as a timeout.
+        If Dinfo = "" Or Dinfo = "servererr" Then
             DoName.IsReg = "获取超时"
         Else
             Dim Rea As Boolean

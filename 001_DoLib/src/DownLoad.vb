@@ -127,8 +127,8 @@ Public Class DownLoad
                 req.Credentials = CredentialCache.DefaultCredentials
                 Dim response As Net.HttpWebResponse = req.GetResponse()
                 temp.FileSize = response.ContentLength '获取文件大小
-                response.Close()
                 temp.FileOther = response.Server '新增服务器信息
+                response.Close()
                 Return temp
 
             ElseIf URL.ToLower.StartsWith("ftp://") Then

@@ -41,7 +41,7 @@ Public Class FileToList
             Dim TextLine As String = str(i)
             ' The line must start with Lab, and the single character after it is dropped as a
             ' separator: "Nopara≡5" gives "5".
-            If Left(TextLine, Len(Lab)) = Lab Then
+            If Left(TextLine, Len(Lab)) = Lab And Len(TextLine) > Len(Lab) Then
                 RaiseEvent MyReturn(Lab, Right(TextLine, Len(TextLine) - Len(Lab) - 1))
             End If
         Next

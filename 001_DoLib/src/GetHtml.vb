@@ -15,9 +15,10 @@ Public Class GetHtml
         ' Failures never throw; callers get "ERROR! " plus the exception message and must check
         ' for that prefix.
         Dim strResult As String = "NULL"
+        Dim httpResp As HttpWebResponse = Nothing
         Try
             Dim httpReq As HttpWebRequest = CType(System.Net.WebRequest.Create(strPage), System.Net.HttpWebRequest)
-            Dim httpResp As HttpWebResponse = CType(httpReq.GetResponse(), System.Net.HttpWebResponse)
+            httpResp = CType(httpReq.GetResponse(), System.Net.HttpWebResponse)
 
             Dim sr As StreamReader = New _
             System.IO.StreamReader(httpResp.GetResponseStream(), System.Text.Encoding.GetEncoding(CodeType))
@@ -27,6 +28,7 @@ Public Class GetHtml
             sr.Close()
             Return strResult
         Catch ex As Exception
+            If Not httpResp Is Nothing Then httpResp.Close()
             strResult = "ERROR! " + ex.Message.ToString
             Return strResult
         End Try

@@ -66,6 +66,7 @@ Public Class GetSource
         ' Write the request data to the request stream:
         Dim requestStream As Stream = request.GetRequestStream()
         requestStream.Write(requestData, 0, requestData.Length)
+        requestStream.Close()
         Dim respone As HttpWebResponse = CType(request.GetResponse(), System.Net.HttpWebResponse)
         Dim sr As StreamReader = New _
             System.IO.StreamReader(respone.GetResponseStream(), System.Text.Encoding.GetEncoding("GB2312"))

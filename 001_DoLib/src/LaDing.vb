@@ -125,12 +125,16 @@ Public Class LaDing
                     ' unchanged in every spelling.
                     Court = chongzuPY(Court, "|" + strchar)
                 End If
+                CharRs.Close()
                 CharRs = Nothing
             Catch ex As Exception
-
+                ' A failed lookup is not dropped: Getlist ends and reports it with the end marker.
+                Conn.Close()
+                Throw
             End Try
 
         Next
+        Conn.Close()
         Dim reRstr = ReplaceC(Court)
         ' ReplaceC keeps the empty leading part of the split, so its output starts with "||".
         ' Collapsing it leaves one leading "|", and Getlist then drops that empty part through
@@ -227,11 +231,11 @@ Public Class LaDing
                 End If
 
             Next
-            ' This end marker is raised only when the whole loop finishes. An exception ends
-            ' the run without it.
+            ' This end marker is raised when the whole loop finishes. An exception ends the run
+            ' with the marker and the error message in place of the second "#RunOver#".
             RaiseEvent Settle("#RunOver#", "#RunOver#")
         Catch ex As Exception
-
+            RaiseEvent Settle("#RunOver#", ex.Message)
         End Try
     End Sub
     Private Sub ReturnResult(ByVal S As String, ByVal d As String)

@@ -271,11 +271,13 @@ Public Class Latina
                     ' a database entry.
                     PyStr = chongzuPY(PyStr, "|" & c)
                 End If
+                r.Close()
                 r = Nothing
             Catch ex As Exception
 
             End Try
         Next
+        Conn.Close()
         Dim PY
         PY = ReplaceC(PyStr)
         ' Collapses the doubled separator that ReplaceC leaves at the start, giving "|a|b".

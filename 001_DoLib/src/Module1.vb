@@ -19,7 +19,8 @@ Module Module1
     End Function
 
     Public Function checkTime()
-        Return Year(Now()) & Right("00" & Month(Now()), 2) & Right("00" & Day(Now()), 2) & Right("00" & Hour(Now()), 2) & Right("00" & Minute(Now()), 2) & Right("00" & Second(Now()), 2)
+        Dim t As Date = Now()
+        Return Year(t) & Right("00" & Month(t), 2) & Right("00" & Day(t), 2) & Right("00" & Hour(t), 2) & Right("00" & Minute(t), 2) & Right("00" & Second(t), 2)
     End Function
 
     Public Function GetLove()
@@ -90,7 +91,7 @@ Module Module1
 
     '创建文件夹
     Public Sub BulidFord(ByVal strPath As String)
-        If blnDirExist(strPath) = True Then
+        If Not Directory.Exists(strPath) Then
             Directory.CreateDirectory(strPath)
         End If
     End Sub
@@ -131,7 +132,7 @@ Module Module1
         Dim v
         For i = 1 To Len(enStr)
             c = Mid(enStr, i, 1)
-            If c = "%" Then
+            If c = "%" And isvalidhex(Mid(enStr, i, 3)) Then
                 v = CInt("&h" & Mid(enStr, i + 1, 2))
                 If v < &H80 Then
                     deStr = deStr & Chr(v)
@@ -171,9 +172,9 @@ Module Module1
             Exit Function
         End If
         c = Mid(str, 2, 1)
-        If Not ((c >= "0" And c <= "9") Or (c >= "A" And c <= "Z")) Then isvalidhex = False : Exit Function
+        If Not ((c >= "0" And c <= "9") Or (c >= "A" And c <= "F")) Then isvalidhex = False : Exit Function
         c = Mid(str, 3, 1)
-        If Not ((c >= "0" And c <= "9") Or (c >= "A" And c <= "Z")) Then isvalidhex = False : Exit Function
+        If Not ((c >= "0" And c <= "9") Or (c >= "A" And c <= "F")) Then isvalidhex = False : Exit Function
     End Function
 
 

@@ -16,19 +16,19 @@ Public Class MyApi
 
     '域名是否注册
     Public Sub DoisReg()
-        ApiUrl = ApiUrl & "DomainIsreg.asp?Dname=" & NowDo
-        GetStage()
+        Dim url As String = ApiUrl & "DomainIsreg.asp?Dname=" & NowDo
+        GetStage(url)
     End Sub
 
     '域名注册
     Public Sub DoToReg()
-        ApiUrl = ApiUrl & "domain_reg.asp?action=softdoreg&domain=" & NowDo & "&userid=" & Userid & "&password=" & PassWord & "&years=1&dopwd=" & Dpass
-        GetStage()
+        Dim url As String = ApiUrl & "domain_reg.asp?action=softdoreg&domain=" & NowDo & "&userid=" & Uri.EscapeDataString(Userid) & "&password=" & Uri.EscapeDataString(PassWord) & "&years=1&dopwd=" & Uri.EscapeDataString(Dpass)
+        GetStage(url)
     End Sub
 
-    Private Sub GetStage()
+    Private Sub GetStage(ByVal url As String)
         Try
-            Dim source As New GetSource(ApiUrl)
+            Dim source As New GetSource(url)
             AddHandler source.MyEvents, AddressOf GetZgsj_MyEvents
             Dim gets As New Threading.Thread(AddressOf source.GetAll)
             gets.Start()

@@ -21,8 +21,11 @@ Public Class MyDes
 
     Public Sub WriteStr()
         Dim SK As New EncryptorClass(Mid(DesKey, (Len(DesKey) - 8) / 2, 8))
-        SK.EncSaveFile(Me.encrypt(), Fname)
-        RaiseEvent ReturnStr("SaveOk")
+        If SK.EncSaveFile(Me.encrypt(), Fname) Then
+            RaiseEvent ReturnStr("SaveOk")
+        Else
+            RaiseEvent ReturnStr("SaveErr")
+        End If
     End Sub
 
     Public Sub ReadStr()

@@ -19,10 +19,15 @@ Public Class RushCheck
 
     Public Sub Run()
         While DoList.Count >= 1
-            For c As Integer = 0 To DoList.Count - 1
+            ' Each round goes through a copy, since Doth_ReDoinfo removes names from pool threads.
+            Dim Names As Object()
+            SyncLock DoList.SyncRoot
+                Names = DoList.ToArray()
+            End SyncLock
+            For c As Integer = 0 To UBound(Names)
                 Try
                     Threading.Thread.Sleep(50)
-                    Dim Do1 As New DomainQ(DoList(c).ToString)
+                    Dim Do1 As New DomainQ(Names(c).ToString)
                     AddHandler Do1.ReDoinfo, AddressOf Doth_ReDoinfo
                     ThreadPool.QueueUserWorkItem(AddressOf Do1.DoMainIsReg)
                     If IsRun = False Then Return
@@ -43,7 +48,9 @@ Public Class RushCheck
             End If
         Else
             RaiseEvent RunRush(D.Dname)
-            DoList.Remove(D.Dname)
+            SyncLock DoList.SyncRoot
+                DoList.Remove(D.Dname)
+            End SyncLock
             RaiseEvent MyReturn(D.Dname & " 无法抢注，已退出查询列表")
 
         End If

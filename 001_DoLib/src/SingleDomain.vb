@@ -186,7 +186,7 @@ Public Class SingleDomain
 
                 NowSort = "暂不执行"
             End If
-            Dim RetTxt As String = NowDomain & "|" & NowExp & "|" & NowExp & "|" & NowDel & "|" & NowStu & "|" & NowSort
+            Dim RetTxt As String = NowDomain & "|" & NowCre & "|" & NowExp & "|" & NowDel & "|" & NowStu & "|" & NowSort
             RaiseEvent MyEvent(RetTxt)
 
 

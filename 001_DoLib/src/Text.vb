@@ -26,11 +26,11 @@ Public Class Text
         End Set
     End Property
     Private StopRun As Boolean = False
-    Public Property _FileValue() As Integer
+    Public Property _FileValue() As String
         Get
             Return FileValue
         End Get
-        Set(ByVal value As Integer)
+        Set(ByVal value As String)
             FileValue = value
         End Set
     End Property
@@ -109,6 +109,7 @@ Public Class Text
     Public Sub GetStrL()
         Try
             Dim sReader As New System.IO.StreamReader(FileName)
+            Using sReader
             Dim n As String = ""
             Dim i As Integer = 0
             Do
@@ -141,8 +142,9 @@ Dontd:
                 System.Threading.Thread.Sleep(ThSleep)
                 i += 1
             Loop Until n Is Nothing
-            ' Means reading has ended, by stop or end of file; queued lookups may still be
-            ' running. Not raised if an exception occurs.
+            End Using
+            ' Means reading has ended, by stop or end of file, and the file is closed; queued
+            ' lookups may still be running. Not raised if an exception occurs.
             RaiseEvent MyEvent("RunOver", "")
         Catch ex As Exception
             Console.Write(System.Environment.NewLine & "error!")
@@ -156,6 +158,7 @@ Dontd:
     Public Sub GetByL()
         Try
             Dim sReader As New System.IO.StreamReader(FileName)
+            Using sReader
             Dim n As String = ""
             Dim i As Integer = 0
             Do
@@ -180,6 +183,7 @@ Dontd:
                 System.Threading.Thread.Sleep(ThSleep)
                 i += 1
             Loop Until n Is Nothing
+            End Using
             RaiseEvent MyEvent("RunOver", "")
         Catch ex As Exception
 
@@ -247,9 +251,11 @@ Dontd:
                 If i > 50 Then Exit Do
             Loop
 
-            writetext(2)
-
-            RaiseEvent MyEvent("CreatFile", "OK")
+            If writetext(2) Then
+                RaiseEvent MyEvent("CreatFile", "OK")
+            Else
+                RaiseEvent MyEvent("CreatFile", "Err")
+            End If
         Else
             ' An existing file is not written; only the event name differs.
             RaiseEvent MyEvent("AppendFile", "OK")
@@ -309,11 +315,12 @@ Dontd:
     'Create模式：清空已有文件或创建文件
     'writetext(指定模式) ;若不提供，均以创建模式打开文件，覆盖原内容
     '追加写入：writetext(1),创建/覆盖写入：writetext(2)
-    Public Sub writetext(opi As Object)
+    ' Returns True when FileValue was written.
+    Public Function writetext(opi As Object) As Boolean
         Try
             Dim NowFile As String = FileName
             ' An empty FileName writes nothing.
-            If NowFile = "" Then Exit Sub
+            If NowFile = "" Then Exit Function
             Dim NowMode As System.IO.FileMode
             Select Case opi
                 Case 1
@@ -336,10 +343,12 @@ Dontd:
             file.Close()
             file = Nothing
             NowMode = Nothing
+            Return True
         Catch ex As Exception
-            ' Any I/O error ends here and callers get no signal.
+            ' Any I/O error ends here and returns False.
             ex = Nothing
+            Return False
         End Try
-    End Sub
+    End Function
 
 End Class

@@ -280,14 +280,15 @@ Public Class domain
 
     ''' <summary>
     ''' Sends the name plus CRLF in UTF-8 over TCP port 43 and returns the decoded reply. Any
-    ''' exception, including a failed connect or an unresolvable host, comes back as "ServerErr"
-    ''' instead of being thrown.
+    ''' exception, including a failed connect, an unresolvable host or a read that waits more than
+    ''' 10 seconds, comes back as "ServerErr" instead of being thrown.
     ''' </summary>
     Public Function doWhoisQuery(ByVal domain As String, ByVal server As String) As String
         Dim tmp As String = ""
         Dim whoisclient As New System.Net.Sockets.TcpClient
         ' SendTimeout is in milliseconds, so a write gets 10 ms.
         whoisclient.SendTimeout = 10
+        whoisclient.ReceiveTimeout = 10000
         Try
             whoisclient.Connect(server, 43)
             Dim whoisstream As System.Net.Sockets.NetworkStream = whoisclient.GetStream
@@ -298,9 +299,8 @@ Public Class domain
                 ' never asked for more than ReceiveBufferSize.
                 Dim resmsg(whoisclient.ReceiveBufferSize) As Byte
                 Dim bytcount As Integer = whoisstream.Read(resmsg, 0, whoisclient.ReceiveBufferSize)
-                ' Reading goes on only while each Read returns at least 64 bytes; the 0 returned
-                ' at end of stream ends the loop.
-                While bytcount >= 64
+                ' Reading goes on until the 0 returned at end of stream ends the loop.
+                While bytcount > 0
                     tmp = tmp & System.Text.Encoding.UTF8.GetString(resmsg, 0, bytcount)
                     bytcount = whoisstream.Read(resmsg, 0, whoisclient.ReceiveBufferSize)
                 End While
@@ -320,8 +320,8 @@ Public Class domain
 
     ''' <summary>
     ''' Returns the raw WHOIS reply, or "SuffNull", "SuffErr", "UnErr" or one of doWhoisQuery's
-    ''' error strings, all as ordinary text. Only the suffix is lowercased for the lookup; the name
-    ''' is sent as given.
+    ''' error strings, all as ordinary text. Only the suffix, the text after the last dot, is
+    ''' lowercased for the lookup; the name is sent as given.
     ''' </summary>
     Public Function DoMainInfo(ByVal domain)
         ' CR, LF and spaces are removed so the name goes out as one line; the query adds the only
@@ -330,7 +330,7 @@ Public Class domain
         domain = Replace(domain, Chr(10), "")
         domain = Replace(domain, " ", "")
         domain = Trim(domain)
-        Dim tmp As String = LCase(Right(domain, Len(domain) - InStr(domain, ".")))
+        Dim tmp As String = LCase(Right(domain, Len(domain) - InStrRev(domain, ".")))
         If tmp = "" Then
             DoMainInfo = "SuffNull"
             Exit Function
@@ -547,7 +547,7 @@ Public Class domain
         arrstr = arrstr & ".ee:爱沙尼亚|.eg:埃及|.eh:西撒哈拉|.er:厄立特利亚|.es:西班牙|.et:埃塞俄比亚|.fi:芬兰|.fj:斐济|.fk:马尔维那斯群岛|.fm:密克罗尼西亚|.fr:法国|"
         arrstr = arrstr & ".ga:加蓬|.gb:英国|.gd:格林纳达|.ge:乔治亚|.gf:法属圭亚那|.gh:加纳|.gi:直布罗陀|.gl:格陵兰（岛）|.gm:赞比亚|.gn:几内亚|.gp:瓜德罗普|.gq:赤道几内亚|"
         arrstr = arrstr & ".gr:希腊|.gt:危地马拉|.gu:关岛|.gw:几内亚比绍|.gy:圭亚那|.hk:香港|.hn:洪都拉斯|.hr:克罗地亚|.ht:海地|.hu:匈牙利|.id:印度尼西亚|.ie:爱尔兰|.il:以色列|.in:印度|"
-        arrstr = arrstr & ".iq:伊拉克|.ir:伊朗|.is:冰岛|.it:意大利|.jm:牙买加|.jo:约旦|.jp:曰本|.ke:肯尼亚|.kh:柬埔寨|.km:科摩罗群岛|.kp:韩国|.kr:北朝鲜|.kw:科威特|.ky:开曼群岛|"
+        arrstr = arrstr & ".iq:伊拉克|.ir:伊朗|.is:冰岛|.it:意大利|.jm:牙买加|.jo:约旦|.jp:曰本|.ke:肯尼亚|.kh:柬埔寨|.km:科摩罗群岛|.kp:北朝鲜|.kr:韩国|.kw:科威特|.ky:开曼群岛|"
         arrstr = arrstr & ".kz:哈萨克斯坦|.la:老挝|.lb:黎巴嫩|.lc:圣路西亚|.li:列支敦士登|.lk:斯里兰卡|.lr:利比里亚|.ls:莱索托|.lt:立陶宛|.lu:卢森堡|.lv:拉托维亚|"
         arrstr = arrstr & ".ly:利比亚|.ma:摩洛哥|.mc:摩纳哥|.md:摩尔多瓦|.me:黑山|.mg:马达加斯加|.mh:马绍尔群岛|.ml:马里|.mn:蒙古|.mo:澳门|.mp:南马利亚那群岛|"
         arrstr = arrstr & ".mq:马提尼克岛|.mr:毛里塔尼亚|.ms:蒙特塞拉特克岛|.mt:马耳他|.mu:毛里求斯|.mv:马尔代夫|.mw:马拉维|.mx:墨西哥|.my:马来西亚|.mz:莫桑比克|"

@@ -19,6 +19,10 @@ Namespace System.Data.OleDb
         Public Sub Open()
             Conn.Open()
         End Sub
+
+        Public Sub Close()
+            Conn.Close()
+        End Sub
     End Class
 
     Public Class OleDbCommand
@@ -63,6 +67,10 @@ Namespace System.Data.OleDb
         Public Function Read() As Boolean
             Return Reader.Read()
         End Function
+
+        Public Sub Close()
+            Reader.Close()
+        End Sub
 
         Default Public ReadOnly Property Item(ByVal i As Integer) As Object
             Get
