@@ -3,7 +3,7 @@ Imports System.IO.Directory
 Imports System.Linq
 Imports System.Text
 
-Module Module1
+Module PublicFn
     Public Function ReplaceK(ByVal GetDoInp)
         GetDoInp = Replace(GetDoInp, "数字", "0,1,2,3,4,5,6,7,8,9")
         GetDoInp = Replace(GetDoInp, "全部", "a,b,c,d,e,f,g,h,i,j,k,l,m,n,o,p,q,r,s,t,u,v,w,x,y,z,0,1,2,3,4,5,6,7,8,9,-")

@@ -2,11 +2,11 @@
 ''' Helpers of the tests: the stub server started once in this process, a message pump that
 ''' waits for a condition, and the press of a control as a user's click raises it.
 ''' </summary>
-Module Stand
+Module Helpers
     Private Started As Boolean = False
 
     Public Sub StartServer()
-        SyncLock GetType(Stand)
+        SyncLock GetType(Helpers)
             If Started Then Exit Sub
             Dim s As New StubServer.Server(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "registry.txt"))
             s.Start()
