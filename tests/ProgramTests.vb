@@ -1,7 +1,7 @@
 Imports InputDoCom
 
 ''' <summary>
-''' The program's jobs, through MainForm as the program makes and joins it.
+''' The main window and its buttons, through MainForm as the program makes and joins it.
 ''' </summary>
 Public Class ProgramTests
     Implements IDisposable
