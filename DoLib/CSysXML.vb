@@ -147,14 +147,14 @@ Public Class CSysXML
         End Try
     End Function
     Public Function SaveElement(ByVal node As String, ByVal element As String, ByVal val As String) As Boolean
-        ' Any failure, including a missing node or a failed save, jumps to L0 and returns False.
-        On Error GoTo L0
+        ' Any failure, including a missing node or a failed save, jumps to SaveErr and returns False.
+        On Error GoTo SaveErr
         Dim tt As XmlNode = XmlDoc.SelectSingleNode("//" & node)
         Dim e As XmlNode = tt.SelectSingleNode(element)
         e.InnerText = val
         XmlDoc.Save(XmlFile)
         Return True
-L0:
+SaveErr:
         Return False
     End Function
 

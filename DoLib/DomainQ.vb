@@ -16,7 +16,7 @@ Public Class DomainQ
     Private WhoisTable As String = "whois.centralnic.net|com,whois.crsnic.net|cn,whois.cnnic.net.cn|net,whois.crsnic.net|org,whois.publicinterestregistry.net|edu,whois.educause.net|mil,whois.nic.mil|aero,whois.information.aero|biz,whois.nic.biz|info,whois.afilias.info|mobi,whois.dotmobiregistry.net|museum,whois.museum|name,whois.nic.name|pro,whois.registrypro.pro|travel,whois.nic.travel|ac,whois.nic.ac|ae,whois.aeda.net.ae|af,whois.nic.af|ag,whois.nic.ag|am,whois.nic.am|as,whois.nic.as|at,whois.nic.at|au,whois.ausregistry.net.au|be,whois.dns.be|bg,whois.register.bg|bj,whois.nic.bj|br,whois.nic.br|bz,whois.belizenic.bz|ca,whois.cira.ca|cd,whois.nic.cd|ch,whois.nic.ch|ci,www.nic.ci|ck,whois.nic.ck|cl,whois.nic.cl|cx,whois.nic.cx|cz,whois.nic.cz|de,whois.denic.de|dk,whois.dk-hostmaster.dk|eu,whois.eu|fi,whois.ficora.fi|fj,whois.usp.ac.fj|fo,whois.ripe.net|fr,whois.nic.fr|gd,whois.adamsnames.tc|gg,whois.channelisles.net|gm,whois.ripe.net|gs,whois.nic.gs|hk,whois.hkirc.hk|hu,whois.nic.hu|id,whois.idnic.net.id|ie,whois.domainregistry.ie|il,whois.isoc.org.il|in,whois.registry.in|io,whois.nic.io|ir,whois.nic.ir|is,whois.isnet.is|it,whois.nic.it|je,whois.channelisles.net|jp,whois.jprs.jp|kg,whois.domain.kg|kr,whois.nic.or.kr|kz,whois.nic.kz|la,whois.nic.la|li,whois.nic.li|lk,whois.nic.lk|lt,whois.domreg.lt|lu,whois.dns.lu|lv,whois.nic.lv|mc,whois.ripe.net|my,whois.mynic.net.my|na,whois.na-nic.com.na|nc,whois.nc|nf,whois.nic.nf|nl,whois.domain-registry.nl|no,whois.norid.no|nu,whois.nic.nu|pe,kero.yachay.pe|pl,whois.dns.pl|pm,whois.nic.fr|pt,whois.dns.pt|re,whois.nic.fr|ro,whois.rotld.ro|ru,whois.ripn.net|sa,saudinic.net.sa|sb,whois.nic.net.sb|se,whois.nic-se.se|sg,whois.nic.net.sg|sh,whois.nic.sh|si,whois.arnes.si|sk,whois.sk-nic.sk|sm,whois.ripe.net|st,whois.nic.st|su,whois.ripn.net|tc,whois.adamsnames.tc|tf,whois.nic.tf|th,whois.thnic.net|tl,whois.nic.tl|tm,whois.nic.tm|to,whois.tonic.to|tv,whois.nic.tv|tw,whois.twnic.net|ua,whois.ua|uk,whois.nic.uk|us,whois.nic.us|uz,whois.cctld.uz|va,whois.ripe.net|vc,whois.opensrs.net|ve,whois.nic.ve|vg,whois.adamsnames.tc|wf,whois.nic.wf|ws,whois.samoanic.ws|yt,whois.nic.yt|cc,whois.nic.cc|co,whois.nic.co|me,whois.nic.me|ba,whois.ripe.net|asia,whois.crsnic.net|ge,whois.ripe.net"
 
     Private DoName As DoInfo
-    Private Dinfo As String
+    Private Reply As String
     '委托事件
     Public Event ReDoinfo(ByVal Re As DoInfo)
     Dim Zgsj As String = "http://api.zgsj.com/agentserver/assist/?u_name=midevia&act=domaincheck&checkTime=20140719180905&checkSum=YOUR_CHECKSUM&d_name="
@@ -96,18 +96,18 @@ Public Class DomainQ
     '查询域名状态
     Public Sub DoMainIsReg()
         '调用查询
-        Dinfo = LCase(doWhoisQuery())
+        Reply = LCase(doWhoisQuery())
         ' An empty reply, or no server or answer (ServerErr), is reported as a timeout.
-        If Dinfo = "" Or Dinfo = "servererr" Then
+        If Reply = "" Or Reply = "servererr" Then
             DoName.IsReg = "获取超时"
         Else
             Dim Rea As Boolean
             Dim reg As Regex
-            ' The patterns are lowercased to match Dinfo, which was lowercased above. Any one
+            ' The patterns are lowercased to match Reply, which was lowercased above. Any one
             ' phrase found anywhere in the reply marks the domain as free.
             Dim NotReg As String = LCase("(No information found in WHOIS|no found|Invalid query or domain name not known in Dot TK Domain Registry|.nl is free|no matching record|Status: free|UNSUPPORTED EXTENSION|Not Registered|no existe|not exist in database|No match|No information available|Not Found|nothing found|referto: whois -h whois.aunic.net -p 43 -s AUNIC -T domain |No such domain|No entries|No data found|is not registered|No data was found|Referencias de Organization No Encontradas|not a registered domain|No Records Found|Sorry - no|not have an entry|domain available for registration)")
             reg = New Regex(NotReg)
-            Rea = reg.IsMatch(Dinfo)
+            Rea = reg.IsMatch(Reply)
             If Rea = True Then
                 DoName.IsReg = "未被注册"
                 DoName.Status = "no"
@@ -177,7 +177,7 @@ Public Class DomainQ
         restr = datstr1 & "\s?\w+(\-|\.)\w+(\-|\.)\d+"
         Dim re As String = ""
         Da1 = New Regex(LCase(restr))
-        Dmatch = Da1.Matches(Dinfo)
+        Dmatch = Da1.Matches(Reply)
         For i As Integer = 0 To Dmatch.Count - 1
             re = Dmatch.Item(i).Value
         Next
@@ -185,10 +185,10 @@ Public Class DomainQ
             re = "-"
         End If
         '去除时间 内容 
-        Dim asa As Regex = New Regex(LCase(datstr1 & "\s"))
+        Dim LabelReg As Regex = New Regex(LCase(datstr1 & "\s"))
         ' Only the label and one following whitespace character are stripped. If no whitespace
         ' follows the label, the label stays, CDate fails and the result is "-".
-        re = asa.Replace(re, "")
+        re = LabelReg.Replace(re, "")
         '填写时间
         DoName.UpTime = FormatDate(re)
         Da1 = Nothing
@@ -204,7 +204,7 @@ Public Class DomainQ
         restr = datstr1 & "\s?\w+(\-|\.)\w+(\-|\.)\d+"
         Dim re As String = ""
         Da1 = New Regex(LCase(restr))
-        Dmatch = Da1.Matches(Dinfo)
+        Dmatch = Da1.Matches(Reply)
         For i As Integer = 0 To Dmatch.Count - 1
             re = Dmatch.Item(i).Value
         Next
@@ -212,8 +212,8 @@ Public Class DomainQ
             re = "-"
         End If
         '去除时间 内容 
-        Dim asa As Regex = New Regex(LCase(datstr1 & "\s"))
-        re = asa.Replace(re, "")
+        Dim LabelReg As Regex = New Regex(LCase(datstr1 & "\s"))
+        re = LabelReg.Replace(re, "")
         '填写时间
         DoName.RegTime = FormatDate(re)
         Da1 = Nothing
@@ -229,7 +229,7 @@ Public Class DomainQ
         restr = datstr1 & "\s?\w+(\-|\.)\w+(\-|\.)\d+"
         Dim re As String = ""
         Da1 = New Regex(LCase(restr))
-        Dmatch = Da1.Matches(Dinfo)
+        Dmatch = Da1.Matches(Reply)
         For i As Integer = 0 To Dmatch.Count - 1
             re = Dmatch.Item(i).Value
         Next
@@ -237,8 +237,8 @@ Public Class DomainQ
             re = "-"
         End If
         '去除时间 内容 
-        Dim asa As Regex = New Regex(LCase(datstr1 & "\s"))
-        re = asa.Replace(re, "")
+        Dim LabelReg As Regex = New Regex(LCase(datstr1 & "\s"))
+        re = LabelReg.Replace(re, "")
         '填写时间
         DoName.OverTime = FormatDate(re)
         Da1 = Nothing
@@ -252,7 +252,7 @@ Public Class DomainQ
         Dim restr As String = "(status:)\s*\w+"
         Dim re As String = ""
         ra1 = New Regex(restr)
-        Dmatch = ra1.Matches(Dinfo)
+        Dmatch = ra1.Matches(Reply)
         For i As Integer = 0 To Dmatch.Count - 1
             re = Dmatch.Item(0).Value
         Next
@@ -271,7 +271,7 @@ Public Class DomainQ
         Dim restr As String = "[0-9a-z\.\-]*@[0-9a-z\.\-]*"
         Dim re As String = ""
         ra1 = New Regex(restr)
-        Dmatch = ra1.Matches(Dinfo)
+        Dmatch = ra1.Matches(Reply)
         For i As Integer = 0 To Dmatch.Count - 1
             re = Dmatch.Item(0).Value
         Next

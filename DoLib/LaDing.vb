@@ -101,7 +101,7 @@ Public Class LaDing
     Private Function RepTxt(ByVal str)
         Conn = New OleDbConnection(ConnStr)
         Conn.Open()
-        Dim Court As String = ""
+        Dim PyStr As String = ""
         Dim Rstr As String = ""
         Dim Lstr As String = ""
         ' Only the first 100 characters are looked up.
@@ -118,12 +118,12 @@ Public Class LaDing
                 CharRs = Com.ExecuteReader()
 
                 If CharRs.Read() Then
-                    Court = chongzuPY(Court, CharRs.Item(0))
+                    PyStr = chongzuPY(PyStr, CharRs.Item(0))
                     Lstr = Lstr & strchar
                 Else
                     ' A character with no pinyin row is added as itself, so it appears
                     ' unchanged in every spelling.
-                    Court = chongzuPY(Court, "|" + strchar)
+                    PyStr = chongzuPY(PyStr, "|" + strchar)
                 End If
                 CharRs.Close()
                 CharRs = Nothing
@@ -135,7 +135,7 @@ Public Class LaDing
 
         Next
         Conn.Close()
-        Dim reRstr = ReplaceC(Court)
+        Dim reRstr = ReplaceC(PyStr)
         ' ReplaceC keeps the empty leading part of the split, so its output starts with "||".
         ' Collapsing it leaves one leading "|", and Getlist then drops that empty part through
         ' the MinLen check.

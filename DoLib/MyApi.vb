@@ -29,7 +29,7 @@ Public Class MyApi
     Private Sub GetStage(ByVal url As String)
         Try
             Dim source As New GetSource(url)
-            AddHandler source.MyEvents, AddressOf GetZgsj_MyEvents
+            AddHandler source.MyEvents, AddressOf Source_MyEvents
             Dim gets As New Threading.Thread(AddressOf source.GetAll)
             gets.Start()
         Catch ex As Exception
@@ -37,7 +37,7 @@ Public Class MyApi
         End Try
     End Sub
 
-    Private Sub GetZgsj_MyEvents(ByVal re As String)
+    Private Sub Source_MyEvents(ByVal re As String)
         RaiseEvent MyReturn(re)
     End Sub
 

@@ -16,12 +16,12 @@ Public Class MyReplace
             Dim li As New List(Of String)
             Dim sta As String = ""
             For Each s As String In strs
-                Dim hh As ViliDate
-                hh = New ViliDate
-                hh._Input = LCase(s)
-                hh._Reg = "^([a-z0-9][a-z0-9\-]{0,60}[a-z0-9])(\.com|\.net|\.org|\.cc|\.cn|\.tv)+$"
+                Dim Check As ViliDate
+                Check = New ViliDate
+                Check._Input = LCase(s)
+                Check._Reg = "^([a-z0-9][a-z0-9\-]{0,60}[a-z0-9])(\.com|\.net|\.org|\.cc|\.cn|\.tv)+$"
 
-                If hh.vilidate = True Then
+                If Check.vilidate = True Then
                     li.Add(s)
                 End If
             Next
@@ -44,9 +44,9 @@ Public Class MyReplace
             Dim strs As Array = Split(str, " ")
             Dim sli As New List(Of String)
             For Each s As String In strs
-                Dim hh As ViliDate
-                hh = New ViliDate(s, "^([a-z0-9][a-z0-9\-]{0,60}[a-z0-9])(\.com|\.net|\.org|\.cc|\.cn|\.tv)+$")
-                If hh.vilidate() = True Then
+                Dim Check As ViliDate
+                Check = New ViliDate(s, "^([a-z0-9][a-z0-9\-]{0,60}[a-z0-9])(\.com|\.net|\.org|\.cc|\.cn|\.tv)+$")
+                If Check.vilidate() = True Then
                     sli.Add(s)
                 End If
             Next

@@ -23,11 +23,11 @@ Public Class SingleDomain
         ' is empty.
         Dim c As String() = Split(NowDomain, "|")
         Dim a As Array = c
-        Dim SuffL As String = a(0)
-        Dim NowN As String = Right(NowDomain, Len(NowDomain) - Len(SuffL))
+        Dim Dname As String = a(0)
+        Dim NowN As String = Right(NowDomain, Len(NowDomain) - Len(Dname))
         Dim sss As Integer = 0
         Dim RetTxt As String
-        Dim NowStatus As String = myDoCmd.DoMainIsReg(SuffL)
+        Dim NowStatus As String = myDoCmd.DoMainIsReg(Dname)
         Dim RegStu = "已被注册"
         Dim NowExp As String = "未知"
         Dim NowUpdate As String = "未知"
@@ -38,7 +38,7 @@ Public Class SingleDomain
         Else
             RegStu = "已被注册"
         End If
-        RetTxt = SuffL & "|" & RegStu & NowN
+        RetTxt = Dname & "|" & RegStu & NowN
         RaiseEvent MyEvent(RetTxt)
 
     End Sub

@@ -237,14 +237,14 @@ Dontd:
 
     Public Sub CreatFile()
         If blnFileExist(FileName) = False Then
-            Dim intFreeFile As Integer = 1
+            Dim SlashPos As Integer = 1
             Dim i As Integer = 1
             Dim e As String
             ' Creates each missing parent folder in turn: "C:\a\b\f.txt" tries "C:", "C:\a" and
             ' "C:\a\b". Paths with no "\" skip the loop; it runs 50 steps at most.
-            Do Until intFreeFile >= InStrRev(FileName, "\")
-                intFreeFile = InStr(intFreeFile + 1, FileName, "\")
-                e = Left(FileName, intFreeFile - 1)
+            Do Until SlashPos >= InStrRev(FileName, "\")
+                SlashPos = InStr(SlashPos + 1, FileName, "\")
+                e = Left(FileName, SlashPos - 1)
                 If blnFileExist(e) = False Then BulidFord(e)
                 Threading.Thread.Sleep(10)
                 i = i + 1
@@ -264,12 +264,12 @@ Dontd:
 
     Public Sub WriteFile() '追加模式，只写，如果没有该文件，或目录，都创建
         If blnFileExist(FileName) = False Then
-            Dim intFreeFile As Integer = 1
+            Dim SlashPos As Integer = 1
             Dim i As Integer = 1
             Dim e As String
-            Do Until intFreeFile >= InStrRev(FileName, "\")
-                intFreeFile = InStr(intFreeFile + 1, FileName, "\")
-                e = Left(FileName, intFreeFile - 1)
+            Do Until SlashPos >= InStrRev(FileName, "\")
+                SlashPos = InStr(SlashPos + 1, FileName, "\")
+                e = Left(FileName, SlashPos - 1)
                 If blnFileExist(e) = False Then BulidFord(e)
                 Threading.Thread.Sleep(10)
                 i = i + 1

@@ -213,7 +213,7 @@ Public Class domain
         Dim tempstr As String = ""
         Dim checkstr As String = ""
         Dim tag() As Integer
-        Dim BlackList(70, 1500) As String
+        Dim Alternatives(70, 1500) As String
         ReDim tag(70)
         Dim ArrTemp
         Dim ArrC As Integer = 0
@@ -222,10 +222,10 @@ Public Class domain
         If vilidate(tempstr) Then
             AddrStr = Split(tempstr, "|")
             ArrC = UBound(AddrStr)
-            ReDim BlackList(ArrC, 70)
+            ReDim Alternatives(ArrC, 70)
             For verti As Integer = 0 To ArrC
                 For hori As Integer = 0 To 69
-                    BlackList(verti, hori) = ""
+                    Alternatives(verti, hori) = ""
                 Next
             Next
             ReDim tag(ArrC)
@@ -233,7 +233,7 @@ Public Class domain
                 tag(verti) = 0
                 ArrTemp = Split(AddrStr(verti), ",")
                 For hori As Integer = 0 To (UBound(ArrTemp))
-                    BlackList(verti, hori) = ArrTemp(hori)
+                    Alternatives(verti, hori) = ArrTemp(hori)
                 Next
             Next
             Dim fx As Integer = 0
@@ -241,14 +241,14 @@ Public Class domain
             ' group runs past its last alternative, that pass yields nothing, resets that group
             ' and the ones after it, and carries one into the group before. The loop ends when the
             ' first group runs out.
-            While BlackList(0, tag(0)) <> ""
+            While Alternatives(0, tag(0)) <> ""
                 ' Pumps Windows Forms messages on each pass so the form keeps responding while a
                 ' large product is built.
                 Application.DoEvents()
                 tempstr = ""
                 For verti As Integer = 0 To ArrC
-                    If BlackList(verti, tag(verti)) <> "" Then
-                        tempstr = tempstr & BlackList(verti, tag(verti))
+                    If Alternatives(verti, tag(verti)) <> "" Then
+                        tempstr = tempstr & Alternatives(verti, tag(verti))
                     Else
                         tempstr = ""
                         If verti < 1 Then Exit For
@@ -442,8 +442,8 @@ Public Class domain
             myval = Matchcoll.Item(i).Value
         Next
         If myval = "" Then myval = "UPERR"
-        Dim Regcach As Regex = New Regex(LCase(tmp & "\s"))
-        myval = Regcach.Replace(myval, "")
+        Dim LabelReg As Regex = New Regex(LCase(tmp & "\s"))
+        myval = LabelReg.Replace(myval, "")
         UpdatedDate = myval
     End Function
     ''' <summary>
@@ -461,8 +461,8 @@ Public Class domain
             myval = Matchcoll.Item(i).Value
         Next
         If myval = "" Then myval = "CRERR"
-        Dim Regcach As Regex = New Regex(LCase(tmp & "\s"))
-        myval = Regcach.Replace(myval, "")
+        Dim LabelReg As Regex = New Regex(LCase(tmp & "\s"))
+        myval = LabelReg.Replace(myval, "")
         CreationDate = myval
     End Function
     ''' <summary>
@@ -480,8 +480,8 @@ Public Class domain
             myval = Matchcoll.Item(i).Value
         Next
         If myval = "" Then myval = "EXERR"
-        Dim Regcach As Regex = New Regex(LCase(tmp & "\s"))
-        myval = Regcach.Replace(myval, "")
+        Dim LabelReg As Regex = New Regex(LCase(tmp & "\s"))
+        myval = LabelReg.Replace(myval, "")
         ExpirationDate = myval
     End Function
 
@@ -535,8 +535,8 @@ Public Class domain
     ''' ".com:".
     ''' </summary>
     Public Function DoExplainD(ByVal domaintemp)
-        Dim explate As String = ""
-        Dim ooo
+        Dim Explain As String = ""
+        Dim Entries
         Dim arrstr As String
         arrstr = "|.com:商业组织,公司|.edu:教研机构|.gov:政府部门|.int:国际组织|.mil:美国军部|.net:网络服务商|"
         arrstr = arrstr & ".org:非盈利组织|.at:奥地利|.ad:安道尔|.ae:阿联酋|.af:阿富汗|.ai:安奎拉|.al:阿尔巴尼亚|.am:亚美尼亚|.ao:安哥拉|.aq:南极洲|.ar:阿根廷|"
@@ -559,16 +559,16 @@ Public Class domain
         arrstr = arrstr & ".tm:土库曼斯坦|.tn:突尼斯|.to:汤加|.tp:东帝汶岛|.tr:土耳其|.tt:特立尼达和多巴哥|.tw:台湾|.tz:坦桑尼亚|.ua:乌克兰|.ug:乌干达|.uk:英国|"
         arrstr = arrstr & ".us:美国|.uy:乌拉圭|.uz:乌兹别克斯坦|.va:梵蒂冈|.ve:委内瑞拉|.vg:维京岛（英）|.vi:维京岛（美）|.vn:越南|.wf:瓦利斯群岛|.ws:萨摩亚群岛|"
         arrstr = arrstr & ".ye:也门|.yu:南斯拉夫|.za:南非|.zm:赞比亚|.zr:扎伊尔|.zw:津巴布韦|"
-        ooo = Split(arrstr, "|")
+        Entries = Split(arrstr, "|")
         domaintemp = "." & domaintemp & ":"
-        For Item As Integer = 0 To UBound(ooo)
-            If InStr(ooo(Item), domaintemp) <> 0 Then
-                explate = Replace(ooo(Item), domaintemp, "")
+        For Item As Integer = 0 To UBound(Entries)
+            If InStr(Entries(Item), domaintemp) <> 0 Then
+                Explain = Replace(Entries(Item), domaintemp, "")
                 Exit For
             End If
         Next
-        If explate <> "" Then
-            DoExplainD = explate
+        If Explain <> "" Then
+            DoExplainD = Explain
         Else
             DoExplainD = "暂无说明"
         End If

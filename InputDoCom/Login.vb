@@ -6,7 +6,7 @@ Imports System.Threading
 ''' </summary>
 Public Class Login
     Private NowLogBox As New Ctrls.LogBox()
-    Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub Login_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Dim Nowforms As MoluForm.FormSet
         Try
             Me.Text = "VIP用户登录器"

@@ -16,15 +16,15 @@ Public Class MainForm
 
     Public Sub New()
         InitializeComponent()
-        AddHandler NewBtn1.Click, AddressOf Button1_Click
-        AddHandler NewListView2.ItemSelect, AddressOf ListViewNF2_ItemSelect
+        AddHandler NewBtn1.Click, AddressOf NewBtn1_Click
+        AddHandler NewListView2.ItemSelect, AddressOf NewListView2_ItemSelect
     End Sub
 
     ''' <summary>
     ''' 开始 and 继续: the words of the text with the chosen suffixes are queried on MyThread, and
     ''' each result comes back through MyInput_Settle.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NewBtn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         MyInput = New DoLib.Latina(MytextBox1._text, MyComo1._selDo)
         AddHandler MyInput.Settle, AddressOf MyInput_Settle
         MyInput._AppIsRun = True
@@ -41,7 +41,7 @@ Public Class MainForm
         Label1.Focus()
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Me.Text = PublicFn.Soft_Name
         Me.MaximizedBounds = Screen.PrimaryScreen.WorkingArea
@@ -104,7 +104,7 @@ Public Class MainForm
             Else
                 '未注册
                 NoRegNum += 1
-                ' The last cell text must match the "点击注册" check in ListViewNF2_ItemSelect, or the
+                ' The last cell text must match the "点击注册" check in NewListView2_ItemSelect, or the
                 ' register link does nothing.
                 List1 = New String() {NoRegNum, D.Dname, D.IsReg, D.Beian, "点击注册"}
                 NewListView2._WiList = List1
@@ -119,7 +119,7 @@ Public Class MainForm
 
     End Sub
 
-    Private Sub ListViewNF2_ItemSelect(ByVal d As DoLib.DoInfo, ByVal NowAct As String)
+    Private Sub NewListView2_ItemSelect(ByVal d As DoLib.DoInfo, ByVal NowAct As String)
         If NowAct = "点击注册" Then
             ' The domain name is appended directly to DoReg_Page, which the config entry
             ' "DoReg_Page" may replace at load.
