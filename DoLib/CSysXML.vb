@@ -138,9 +138,9 @@ Public Class CSysXML
         Try
             Dim tt As XmlNode = XmlDoc.SelectSingleNode("//" & node)
             Dim e As XmlNode = tt.SelectSingleNode(element)
-            Return e.InnerText.ToString()
+            Return e.InnerText
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
             ' XML_Insert reloads XmlDoc from the file, so a later call sees the new element.
             XML_Insert("//" & node, element, "", "", "")
             Return "$"

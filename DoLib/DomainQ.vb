@@ -57,11 +57,11 @@ Public Class DomainQ
                 ' read back the data
                 Dim bytes As [Byte]() = New [Byte](tcpClient.ReceiveBufferSize) {}
                 Dim numberOfBytesRead As Integer = 0
-                numberOfBytesRead = networkStream.Read(bytes, 0, CInt(tcpClient.ReceiveBufferSize))
+                numberOfBytesRead = networkStream.Read(bytes, 0, tcpClient.ReceiveBufferSize)
                 ' Reading goes on until the server closes the connection and Read returns 0.
                 Do While (numberOfBytesRead > 0)
                     result = result + Encoding.UTF8.GetString(bytes, 0, numberOfBytesRead)
-                    numberOfBytesRead = networkStream.Read(bytes, 0, CInt(tcpClient.ReceiveBufferSize))
+                    numberOfBytesRead = networkStream.Read(bytes, 0, tcpClient.ReceiveBufferSize)
                 Loop
             Else
                 If Not networkStream.CanWrite Then
@@ -248,7 +248,6 @@ Public Class DomainQ
     Private Sub GetStatus()
         Dim Dmatch As MatchCollection
         Dim ra1 As Regex
-        Dim strgex As New Regex("(status:)\s*\w+")
         Dim restr As String = "(status:)\s*\w+"
         Dim re As String = ""
         ra1 = New Regex(restr)
@@ -256,7 +255,6 @@ Public Class DomainQ
         For i As Integer = 0 To Dmatch.Count - 1
             re = Dmatch.Item(0).Value
         Next
-        strgex = Nothing
         re = LCase(re)
         re = Replace(re, "status:", "")
         re = Trim(re)
@@ -267,7 +265,6 @@ Public Class DomainQ
     Private Sub GetDoEmReg()
         Dim Dmatch As MatchCollection
         Dim ra1 As Regex
-        Dim strgex As New Regex("[0-9a-z\.\-]*@[0-9a-z\.\-]*")
         Dim restr As String = "[0-9a-z\.\-]*@[0-9a-z\.\-]*"
         Dim re As String = ""
         ra1 = New Regex(restr)
@@ -275,7 +272,6 @@ Public Class DomainQ
         For i As Integer = 0 To Dmatch.Count - 1
             re = Dmatch.Item(0).Value
         Next
-        strgex = Nothing
         re = LCase(re)
         re = Trim(re)
         DoName.Email = re
@@ -334,11 +330,10 @@ Public Class DomainQ
         Dim DateResult As String
         Try
             Dim DateTimeResult As Date = CDate(theTime)
-            DateResult = Format(DateTimeResult, "yyyy-MM-dd").ToString
+            DateResult = Format(DateTimeResult, "yyyy-MM-dd")
 
         Catch ex As Exception
 
-            Dim q As Exception = ex
             DateResult = "-"
 
         End Try

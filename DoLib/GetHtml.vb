@@ -29,7 +29,7 @@ Public Class GetHtml
             Return strResult
         Catch ex As Exception
             If Not httpResp Is Nothing Then httpResp.Close()
-            strResult = "ERROR! " + ex.Message.ToString
+            strResult = "ERROR! " + ex.Message
             Return strResult
         End Try
     End Function

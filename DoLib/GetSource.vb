@@ -45,7 +45,7 @@ Public Class GetSource
             sr.Close()
             Return strResult
         Catch ex As Exception
-            strResult = "ERROR! " + ex.Message.ToString()
+            strResult = "ERROR! " + ex.Message
             Return strResult
         End Try
     End Function

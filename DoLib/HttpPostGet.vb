@@ -18,8 +18,6 @@ Public Class HttpPostGet
         NowUrl = url
         NowPar = para
         NowLab = lab
-        Dim tmpurl As String
-        tmpurl = NowUrl & "?" & NowPar
     End Sub
     Public Sub GetHttp()
         Dim tmpurl As String
@@ -40,20 +38,16 @@ Public Class HttpPostGet
     End Sub
 #Region "小区环境模块 http的GET方法"
     Private Function httpsend_get(ByVal geturl As String) As String
-        Dim httpReq, _back As String
+        Dim _back As String
         Try
             Dim httprequest As HttpWebRequest
             Dim httpresponse As HttpWebResponse
-            Dim statuscode As Integer
             Dim requeststream As Stream
-            Dim requestUri As Uri
             Dim webReq As WebRequest
             Dim webResp As WebResponse
             Dim reader As StreamReader
 
-            httpReq = geturl
-            requestUri = New Uri(geturl)
-            webReq = WebRequest.Create(httpReq)
+            webReq = WebRequest.Create(geturl)
             httprequest = CType(webReq, HttpWebRequest)
 
 
@@ -64,10 +58,6 @@ Public Class HttpPostGet
             ' GetResponse throws WebException for connection failures and for error status codes,
             ' so those replies reach callers only as the fixed text Server Error.
             webResp = httprequest.GetResponse
-            httpresponse = CType(webResp, HttpWebResponse)
-            statuscode = httpresponse.StatusCode
-
-            httprequest = CType(webReq, HttpWebRequest)
             httpresponse = CType(webResp, HttpWebResponse)
 
             requeststream = httpresponse.GetResponseStream
@@ -94,22 +84,17 @@ Public Class HttpPostGet
 #Region "HTTPPOST方法"
     Private Function http_post(ByVal geturl As String, ByVal postText As String) As String
         ' Http Post Data
-        Dim httpreq As String
         Dim httpres As String
         Try
             Dim objHttpRequest As HttpWebRequest
             Dim objHttpResponse As HttpWebResponse
-            Dim statusCode As Integer
             Dim formData As String
-            Dim requestUri As Uri
             Dim webReq As WebRequest
             Dim webResp As WebResponse
             Dim RequestStream As Stream
             Dim reader As StreamReader
 
-            httpreq = geturl
-            requestUri = New Uri(httpreq)
-            webReq = WebRequest.Create(httpreq)
+            webReq = WebRequest.Create(geturl)
             objHttpRequest = CType(webReq, HttpWebRequest)
 
             objHttpRequest.KeepAlive = True
@@ -132,9 +117,6 @@ Public Class HttpPostGet
 
             webResp = objHttpRequest.GetResponse
             objHttpResponse = CType(webResp, HttpWebResponse)
-            statusCode = objHttpResponse.StatusCode
-
-            objHttpResponse = CType(webResp, HttpWebResponse)
             RequestStream = objHttpResponse.GetResponseStream
             reader = New StreamReader(RequestStream, Encoding.Default)
             httpres = reader.ReadToEnd
@@ -147,7 +129,7 @@ Public Class HttpPostGet
         Catch ex As System.Net.WebException
             ' Unlike GET, a WebException here returns the exception message, so failure text
             ' differs between the two methods.
-            Return ex.Message.ToString
+            Return ex.Message
         Catch ex As Exception
             http_post = "App Error" '返回错误信息
         End Try
@@ -210,12 +192,6 @@ Public Class HttpPostGet
             End If
         Next
         URLEncoding = strReturn
-        strReturn = Nothing
-        i = Nothing
-        vstrIn1 = Nothing
-        intAsc = Nothing
-        intAsc1 = Nothing
-        intAsc2 = Nothing
     End Function
 #End Region
 

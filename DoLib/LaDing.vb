@@ -102,8 +102,6 @@ Public Class LaDing
         Conn = New OleDbConnection(ConnStr)
         Conn.Open()
         Dim PyStr As String = ""
-        Dim Rstr As String = ""
-        Dim Lstr As String = ""
         ' Only the first 100 characters are looked up.
         For i As Integer = 1 To 100
             If Len(str) < i Then Exit For
@@ -119,7 +117,6 @@ Public Class LaDing
 
                 If CharRs.Read() Then
                     PyStr = chongzuPY(PyStr, CharRs.Item(0))
-                    Lstr = Lstr & strchar
                 Else
                     ' A character with no pinyin row is added as itself, so it appears
                     ' unchanged in every spelling.
@@ -184,9 +181,7 @@ Public Class LaDing
     End Function
     Public Sub Getlist()
         Try
-            Dim str As String = InputStr
-            Dim rdom As String = ""
-            Dim sh As List(Of String) = OrderRemove(str)
+            Dim sh As List(Of String) = OrderRemove(InputStr)
             Dim reStr As String
             For Each item As String In sh.Distinct
                 reStr = replaceRoman(item)
@@ -275,8 +270,7 @@ Public Class LaDing
         Return repeatstr
     End Function
     Private Function OrderRemove(ByVal str As String) As List(Of String)
-        Dim StrKill As String = str
-        Dim OKstr As String = ReplaceNoStr(StrKill)
+        Dim OKstr As String = ReplaceNoStr(str)
         ' Splitting on single spaces leaves empty items wherever characters were replaced. The
         ' empty check below discards them.
         Dim pArr As Array = Split(OKstr, " ")
@@ -302,9 +296,7 @@ Public Class LaDing
             End If
 
         Next
-        StrKill = ""
         For Each item As String In listStr.Distinct
-            StrKill = StrKill & vbCrLf & item
             listOK.Add(item)
         Next
         Return listOK

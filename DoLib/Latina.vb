@@ -251,8 +251,6 @@ Public Class Latina
         Dim c As String
         Dim r As OleDbDataReader
         Dim PyStr As String = ""
-        Dim LastPY As String = ""
-        Dim SelCh As String = ""
         ' Only the first 100 characters are looked up. A character whose query throws is left out
         ' of every combination.
         For i = 1 To 100
@@ -265,7 +263,6 @@ Public Class Latina
                 r = cmd.ExecuteReader
                 If r.Read Then
                     PyStr = chongzuPY(PyStr, r.Item(0))
-                    SelCh = SelCh & c
                 Else
                     ' A character with no row in CnStr is kept literally, in the same "|x" form as
                     ' a database entry.
@@ -346,9 +343,8 @@ Public Class Latina
         Return resultstr
     End Function
     Public Sub Getlist()
-        Dim InputString As String = InputStr
         Dim LastPY As String = ""
-        Dim chli As List(Of String) = OrderRemove(InputString)
+        Dim chli As List(Of String) = OrderRemove(InputStr)
         For Each str As String In chli.Distinct
             LastPY = replaceRoman(str)
             ' Setting _AppIsRun to False stops the loop before the next word. Checks already
@@ -458,10 +454,8 @@ Public Class Latina
                 vchars.Add(charone)
             End If
         Next
-        newstr2 = ""
         Dim chars As List(Of String) = New List(Of String)
         For Each ch As String In vchars.Distinct
-            newstr2 = newstr2 & vbCrLf & ch
             chars.Add(ch)
         Next
         Return chars

@@ -52,11 +52,6 @@ Module PublicFn
     Public Function GetAllFile(ByVal path As String)
         Try
             Dim allFiles As String = ""
-            Dim dirs As String()
-            dirs = Directory.GetDirectories(path)
-            Dim files As String()
-            files = Directory.GetFiles(path)
-
             '获取文件时间
             Dim dirInfo As DirectoryInfo = New DirectoryInfo(path)
             Dim fs As List(Of FileInfo) = New List(Of FileInfo)
@@ -64,10 +59,8 @@ Module PublicFn
                 fs.Add(file)
             Next
             Dim query = From file In fs Order By file.LastWriteTime Descending Select file
-            Dim files2 As List(Of FileInfo) = query.ToList()
-            Dim stri As Integer = 0
-            For Each file As FileInfo In files2
-                stri = stri + 1
+            Dim files As List(Of FileInfo) = query.ToList()
+            For Each file As FileInfo In files
                 allFiles = allFiles & "|" & Replace(Replace(file.Name, ".csv", ""), ".txt", "") & "," & file.CreationTime()
             Next
             Return allFiles

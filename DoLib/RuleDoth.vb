@@ -34,7 +34,6 @@ Public Class RuleDoth
 
     Public Sub AllRun()
         Dim str As String = ""
-        Dim re As String = ""
         Dim a1(70, 1500) As String
         Dim p(70) As Integer
         Dim d As Array

@@ -22,16 +22,11 @@ Public Class SingleDomain
         ' included, is echoed back. "abc.com|x" gives "abc.com|<status>|x"; with no "|" the tail
         ' is empty.
         Dim c As String() = Split(NowDomain, "|")
-        Dim a As Array = c
-        Dim Dname As String = a(0)
+        Dim Dname As String = c(0)
         Dim NowN As String = Right(NowDomain, Len(NowDomain) - Len(Dname))
-        Dim sss As Integer = 0
         Dim RetTxt As String
         Dim NowStatus As String = myDoCmd.DoMainIsReg(Dname)
         Dim RegStu = "已被注册"
-        Dim NowExp As String = "未知"
-        Dim NowUpdate As String = "未知"
-        Dim NowCre As String = "未知"
         ' Only the exact reply "no" counts as unregistered; any other reply reports registered.
         If NowStatus = "no" Then
             RegStu = "未被注册"
@@ -45,7 +40,6 @@ Public Class SingleDomain
 
     Public Sub TsoDomain()
         Try
-            Dim sss As Integer = 0
             Dim DoRes As String
             DoRes = myDoCmd.DoMainIsReg(NowDomain)
             Dim NowStatus As String = "no"
@@ -63,36 +57,35 @@ Public Class SingleDomain
                 Dim Arrt() As String = Split(DoRes, "|")
                 If UBound(Arrt, 1) >= 2 Then
 
-                    Dim Arrs As Array = Arrt
                     'chuangjianshijian
-                    Dim rets As String = Arrs(1)
+                    Dim rets As String = Arrt(1)
                     Dim DT1 As DateTime
                     ' An "ERR" marker means that date was not available. Other text is converted
                     ' by CDate rules for the current culture; unparseable text throws into the
                     ' catch below and fails the whole domain.
                     If rets <> "CRERR" Then
                         DT1 = rets
-                        NowCre = Format(CDate(DT1), "yyyy年MM月dd日").ToString
+                        NowCre = Format(DT1, "yyyy年MM月dd日")
                     Else
                         NowCre = "获取失败"
                     End If
 
                     'gengxinshijian
-                    Dim rets1 As String = Arrs(0)
+                    Dim rets1 As String = Arrt(0)
                     Dim DT2 As DateTime
                     If rets1 <> "UPERR" Then
                         DT2 = rets1
-                        NowUpdate = Format(CDate(DT2), "yyyy年MM月dd日").ToString
+                        NowUpdate = Format(DT2, "yyyy年MM月dd日")
                     Else
                         NowUpdate = "获取失败"
                     End If
 
 
-                    Dim rets2 As String = Arrs(2)
+                    Dim rets2 As String = Arrt(2)
                     Dim DT3 As DateTime
                     If rets2 <> "EXERR" Then
                         DT3 = rets2
-                        NowExp = Format(CDate(DT3), "yyyy年MM月dd日").ToString
+                        NowExp = Format(DT3, "yyyy年MM月dd日")
                     Else
                         NowExp = "获取失败"
                     End If
@@ -119,7 +112,6 @@ Public Class SingleDomain
     End Sub
     Public Sub TroDomain()
         Try
-            Dim sss As Integer = 0
             Dim DoRes As String
             DoRes = myDoCmd.DoMainIsReg(NowDomain)
             ' Lowercased so the "pendingdelete" check below ignores case.
@@ -139,36 +131,35 @@ Public Class SingleDomain
                 Dim Arrt() As String = Split(DoRes, "|")
                 If UBound(Arrt, 1) >= 2 Then
 
-                    Dim Arrs As Array = Arrt
                     'chuangjianshijian
-                    Dim rets As String = Arrs(1)
+                    Dim rets As String = Arrt(1)
                     Dim DT1 As DateTime
                     If rets <> "CRERR" Then
                         DT1 = rets
-                        NowCre = Format(CDate(DT1), "yyyy年MM月dd日").ToString
+                        NowCre = Format(DT1, "yyyy年MM月dd日")
                     Else
                         NowCre = "获取失败"
                     End If
 
                     'gengxinshijian
-                    Dim rets1 As String = Arrs(0)
+                    Dim rets1 As String = Arrt(0)
                     Dim DT2 As DateTime
                     If rets1 <> "UPERR" Then
                         DT2 = rets1
-                        NowUpdate = Format(CDate(DT2), "yyyy年MM月dd日").ToString
+                        NowUpdate = Format(DT2, "yyyy年MM月dd日")
                         ' Deletion time is the update date plus 7 days, e.g. an update on the 3rd
                         ' gives the 10th. It stays unknown when the update date is missing.
-                        NowDel = Format(DateAdd(DateInterval.Day, 7, DT2), "yyyy年MM月dd日").ToString & " 凌晨：02:00:00"
+                        NowDel = Format(DateAdd(DateInterval.Day, 7, DT2), "yyyy年MM月dd日") & " 凌晨：02:00:00"
                     Else
                         NowUpdate = "获取失败"
                     End If
 
 
-                    Dim rets2 As String = Arrs(2)
+                    Dim rets2 As String = Arrt(2)
                     Dim DT3 As DateTime
                     If rets2 <> "EXERR" Then
                         DT3 = rets2
-                        NowExp = Format(CDate(DT3), "yyyy年MM月dd日").ToString
+                        NowExp = Format(DT3, "yyyy年MM月dd日")
                     Else
                         NowExp = "获取失败"
                     End If

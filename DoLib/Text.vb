@@ -111,7 +111,6 @@ Public Class Text
             Dim sReader As New System.IO.StreamReader(FileName)
             Using sReader
             Dim n As String = ""
-            Dim i As Integer = 0
             Do
                 If StopRun = True Then
                     Exit Do
@@ -120,7 +119,7 @@ Public Class Text
                 If Not n Is Nothing Then
                     ' Lines starting with "[" are skipped.
                     If Left(n, 1) = "[" Then GoTo Dontd
-                    Dim re As New DoInfo(ReplaceNoStr(n.ToString)) '去掉所有非数字与字母和.-的字符串
+                    Dim re As New DoInfo(ReplaceNoStr(n)) '去掉所有非数字与字母和.-的字符串
                     ' Rejects names with no dot (0) or a leading dot (1).
                     If InStr(re.Dname, ".") <= 1 Then GoTo Dontd
                     If StrLen <> 0 And StrLen <> re.length Then GoTo Dontd
@@ -140,7 +139,6 @@ Dontd:
                 ' Also runs for skipped lines and after the last read, so the delay paces every
                 ' line, not only queued lookups.
                 System.Threading.Thread.Sleep(ThSleep)
-                i += 1
             Loop Until n Is Nothing
             End Using
             ' Means reading has ended, by stop or end of file, and the file is closed; queued
@@ -160,7 +158,6 @@ Dontd:
             Dim sReader As New System.IO.StreamReader(FileName)
             Using sReader
             Dim n As String = ""
-            Dim i As Integer = 0
             Do
                 If StopRun = True Then
                     Exit Do
@@ -168,7 +165,7 @@ Dontd:
                 n = sReader.ReadLine()
                 If Not n Is Nothing Then
                     If Left(n, 1) = "[" Then GoTo Dontd
-                    Dim re As New DoInfo(ReplaceNoStr(n.ToString))
+                    Dim re As New DoInfo(ReplaceNoStr(n))
                     If InStr(re.Dname, ".") <= 1 Then GoTo Dontd
                     If StrLen <> 0 And StrLen <> re.length Then GoTo Dontd
                     If StrTyp <> 0 And StrTyp <> re.Type Then GoTo Dontd
@@ -181,7 +178,6 @@ Dontd:
 Dontd:
 
                 System.Threading.Thread.Sleep(ThSleep)
-                i += 1
             Loop Until n Is Nothing
             End Using
             RaiseEvent MyEvent("RunOver", "")
@@ -339,10 +335,7 @@ Dontd:
             ' WriteLine adds a line break after FileValue, so each append lands on its own line.
             sw.WriteLine(FileValue)
             sw.Close()
-            sw = Nothing
             file.Close()
-            file = Nothing
-            NowMode = Nothing
             Return True
         Catch ex As Exception
             ' Any I/O error ends here and returns False.

@@ -236,7 +236,6 @@ Public Class domain
                     Alternatives(verti, hori) = ArrTemp(hori)
                 Next
             Next
-            Dim fx As Integer = 0
             ' tag works like an odometer. The last group's index advances on every pass. When a
             ' group runs past its last alternative, that pass yields nothing, resets that group
             ' and the ones after it, and carries one into the group before. The loop ends when the
@@ -266,7 +265,6 @@ Public Class domain
                 If tempstr <> "" Then
                     checkstr = checkstr & "|" & tempstr
                 End If
-                fx = fx + 1
             End While
             Buildlist = checkstr
         Else
@@ -398,9 +396,6 @@ Public Class domain
     Public Function GetWhoisServer2(ByVal Domain)
         Dim str As String = LCase(DoMainInfo(Domain))
         Dim i As Integer
-        For i = 1 To Len(str)
-            Dim tmp As String = Mid(str, i, 1)
-        Next
         If Right(Domain, 2) = "cn" Then
             GetWhoisServer2 = GetDoEmReg(str)
         Else
@@ -491,14 +486,12 @@ Public Class domain
         Dim pattern As String
         pattern = "(status:)\s*\w+"
         Dim myval As String = ""
-        Dim reg As New Regex(pattern)
         Dim regonhtml As New Regex(pattern)
         Dim Matchcoll As MatchCollection
         Matchcoll = regonhtml.Matches(str)
         For i = 0 To Matchcoll.Count - 1
             myval = Matchcoll.Item(0).Value
         Next
-        reg = Nothing
         myval = LCase(myval)
         myval = Replace(myval, "status:", "")
         myval = Trim(myval)
@@ -511,14 +504,12 @@ Public Class domain
         pattern = "[0-9a-z\.\-]*@[0-9a-z\.\-]*"
         Dim myval As String = ""
         Dim reg As New Regex(pattern)
-        Dim regonhtml As New Regex(pattern)
         Dim Matchcoll As MatchCollection
 
         Matchcoll = reg.Matches(str)
         For i = 0 To Matchcoll.Count - 1
             myval = Matchcoll.Item(0).Value
         Next
-        regonhtml = Nothing
         myval = LCase(myval)
         myval = Trim(myval)
         GetDoEmReg = myval
@@ -587,7 +578,6 @@ Public Class domain
         Dim mResult As String = ""
         Dim pattern As String
         pattern = "\|\w{2,4}\,"
-        Dim regonhtml As New Regex(pattern)
         Dim reg As New Regex(pattern)
         Dim Matchcoll As MatchCollection
 
@@ -595,7 +585,6 @@ Public Class domain
         For i = 0 To Matchcoll.Count - 1
             mResult = mResult & "," & Matchcoll.Item(i).Value
         Next
-        regonhtml = Nothing
         mResult = LCase(mResult)
         mResult = Replace(mResult, "\", "")
         mResult = Replace(mResult, ",", "")

@@ -69,9 +69,9 @@ Public Class Login
     End Sub
 
     Private Sub OpenForm()
-        Userid = NowLogBox._Userid.ToString()
+        Userid = NowLogBox._Userid
         ' Only the 32-character MD5 hash of the password is kept, never the typed text.
-        PassWord = MD5Y(NowLogBox._UserPass.ToString(), 32)
+        PassWord = MD5Y(NowLogBox._UserPass, 32)
         ' MainForm must be shown before this form closes: the application ends only after all
         ' forms close, so reversing the order would end it.
         MainForm.Show()
@@ -100,7 +100,7 @@ Public Class Login
                 Case "VipBuy_Page" : User_Reg = re
             End Select
         Catch ex As Exception
-            MsgBox(ex.Message.ToString())
+            MsgBox(ex.Message)
         End Try
     End Sub
 #End Region

@@ -49,7 +49,6 @@ Public Class MainForm
         theBg = New MoluForm.FormSet(Me, True, Me.Text, True)
         NewListView1.AddTit("序号|域名|查询结果|注册时间|更新时间|到期时间|数据源")
         NewListView2.AddTit("序号|域名|查询结果|数据源|立即注册")
-        Dim domain As New DoLib.domain
         '变量初始化
         Dim initComo As String = "COM,NET,INFO,ORG"
         MyComo1._CmList = initComo
@@ -238,7 +237,7 @@ Public Class MainForm
                     Return
             End Select
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
 
     End Sub

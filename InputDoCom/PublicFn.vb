@@ -50,21 +50,21 @@ Module PublicFn
         Dim deStr As String = ""
         Dim c As Object, i As Object, ss As Object
         For i = 1 To Len(enStr)
-            c = Mid(enStr, CInt(i), 1)
-            If c = "%" And isvalidhex(Mid(enStr, CInt(i), 3)) Then
+            c = Mid(enStr, i, 1)
+            If c = "%" And isvalidhex(Mid(enStr, i, 3)) Then
                 ss = HexValue(Mid(enStr, i + 1, 2))
                 If ss < 128 Then
-                    deStr = deStr & Chr(CInt(ss))
+                    deStr = deStr & Chr(ss)
                     i = i + 2
                 Else
-                    If isvalidhex(Mid(enStr, CInt(i), 3)) Then
-                        If isvalidhex(Mid(enStr, CInt(i + 3), 3)) Then
+                    If isvalidhex(Mid(enStr, i, 3)) Then
+                        If isvalidhex(Mid(enStr, i + 3, 3)) Then
                             ss = HexValue(Mid(enStr, i + 1, 2) & Mid(enStr, i + 4, 2))
-                            deStr = deStr & Chr(CInt(ss))
+                            deStr = deStr & Chr(ss)
                             i = i + 5
                         Else
                             ss = HexValue(Mid(enStr, i + 1, 2) & Hex(Asc(Mid(enStr, i + 3, 1))))
-                            deStr = deStr & Chr(CInt(ss))
+                            deStr = deStr & Chr(ss)
                             i = i + 3
                         End If
                     Else
@@ -77,9 +77,7 @@ Module PublicFn
                 deStr = deStr & c
             End If
         Next
-        Dim strReturn As Object
-        strReturn = deStr
-        Return strReturn
+        Return deStr
     End Function
 
     Private Function HexValue(ByVal digits As String) As Integer
@@ -266,8 +264,7 @@ Module PublicFn
             If p.ShowDialog() = DialogResult.OK Then
                 Dim s As Stream = p.OpenFile()
                 s.Close()
-                Dim file As String = p.FileName.ToString()
-                Return file
+                Return p.FileName
             Else
                 Return ""
             End If
@@ -285,8 +282,7 @@ Module PublicFn
             fd.FilterIndex = 2 '选择第二个过滤器 
             fd.RestoreDirectory = True '记忆上次目录
             If fd.ShowDialog() = DialogResult.OK Then
-                Dim file As String = fd.FileName.ToString()
-                Return file
+                Return fd.FileName
             Else
                 Return ""
             End If

@@ -92,11 +92,8 @@ Public Class Text
     Public Function GetAllFile(ByVal path As String)
         Try
             Dim str As String = ""
-            Dim dirs() As String = System.IO.Directory.GetDirectories(path)
-            Dim files() As String = System.IO.Directory.GetFiles(path)
             Dim dir As New DirectoryInfo(path)
             Dim listTemp As New List(Of FileInfo)() '将获得的目录信息放入到list中 
-            Dim i As Integer = 0
             For Each fileInf As FileInfo In dir.GetFiles() 'dir.GetFiles是获取目录中所有文件
                 listTemp.Add(fileInf)
             Next
@@ -105,7 +102,6 @@ Public Class Text
                          Select file '将获得的list通过linq做处理，按修改时间由新到旧排序
             Dim list As List(Of FileInfo) = query1.ToList()
             For Each fileInfo As FileInfo In list '对排序后的list再进行遍历，赋值
-                i += 1
                 '输出信息 
                 str = str & "|" & Replace(Replace(fileInfo.Name, ".csv", ""), ".txt", "") & "," & fileInfo.CreationTime
             Next
@@ -164,8 +160,7 @@ Public Class SaveText
             ns.WriteLine("")
             ns.Close()
         End If
-        Dim ISOK As String
-        ISOK = PublicFn.writetext(TxtPath, 1, TxtValue)
+        PublicFn.writetext(TxtPath, 1, TxtValue)
     End Sub
     '进行处理之后添加
     Private Sub RemDolist(ByVal TxtPath As String, ByVal TxtValue As String)
@@ -174,7 +169,6 @@ Public Class SaveText
             ns.WriteLine("")
             ns.Close()
         End If
-        Dim ISOK As String
-        ISOK = PublicFn.writetext(TxtPath, 2, TxtValue)
+        PublicFn.writetext(TxtPath, 2, TxtValue)
     End Sub
 End Class
