@@ -283,47 +283,47 @@ Public Class DomainQ
     ''' </summary>
     Private Sub Dostr()
         '对话说明
-        Dim dobool As String
-        dobool = "未知"
+        Dim StaStr As String
+        StaStr = "未知"
         Select Case DoName.Status
             Case "ok"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "inactive"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "clientdeleteprohibited"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "serverdeleteprohibited"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "clientupdateprohibited"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "serverupdateprohibited"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "pendingdelete"
-                dobool = "可以抢注"
+                StaStr = "可以抢注"
             Case "pendingtransfer"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "clienttransferprohibited"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "servertransferprohibited"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "clientrenewprohibited"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "serverrenewprohibited"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "clienthold"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "serverhold"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "pendingverification"
-                dobool = "不可抢注"
+                StaStr = "不可抢注"
             Case "no"
-                dobool = "可以抢注"
+                StaStr = "可以抢注"
             Case ""
-                dobool = "可以抢注"
+                StaStr = "可以抢注"
             Case Else
-                dobool = "状态不明"
+                StaStr = "状态不明"
         End Select
-        DoName.DoStaStr = dobool
+        DoName.DoStaStr = StaStr
     End Sub
     '格式化时间
     Private Function FormatDate(ByVal theTime As String) As String
